@@ -1,0 +1,50 @@
+Partial Class Form1
+    Inherits ComponentFactory.Krypton.Toolkit.KryptonForm
+
+    Friend WithEvents NUD_TOUT As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents CheckBox1 As ComponentFactory.Krypton.Toolkit.KryptonCheckBox
+    Friend WithEvents NUD_TOUT_1 As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents NUD_TOUT_2 As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents NUD_TOUT_3 As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents Button3 As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents ButtonTemp As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents B_FTPTest As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents B_FTPTestWrite As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents UD_FTPRESPONSETIMEOUT As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents UD_FTPPORT As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents NumericUpDown_Aufbewahrung As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents nud_IndexProz_min As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents nud_IndexProz_max As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents Button_Gesamt_Edit As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents Button_Gesamt_Delete As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents Button_Wartung_Delete As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents Button_Wartung_Edit As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents Button_Diff_Delete As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents NumericUpDownTaskvor As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents NumericUpDownTasknach As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents Button7 As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents Button8 As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents UD_smtp_port As ComponentFactory.Krypton.Toolkit.KryptonNumericUpDown
+    Friend WithEvents Button2 As ComponentFactory.Krypton.Toolkit.KryptonButton
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents LabelFTP As ComponentFactory.Krypton.Toolkit.KryptonTextBox
+    Friend WithEvents CheckBoxAES As ComponentFactory.Krypton.Toolkit.KryptonCheckBox
+    Friend WithEvents CheckBoxZIP As ComponentFactory.Krypton.Toolkit.KryptonCheckBox
+    Friend WithEvents ToolStripDropDownButton2 As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents HilfeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IndexToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripStatusLabel2 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripProgressBar2 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents StatusStrip2 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripProgressBar1 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents GV_Gesamt As ComponentFactory.Krypton.Toolkit.KryptonDataGridView
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents GV_Diff As ComponentFactory.Krypton.Toolkit.KryptonDataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class

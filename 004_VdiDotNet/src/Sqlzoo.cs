@@ -1,0 +1,153 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+namespace VdiDotNet
+{
+public class InfoMessageEventArgs : EventArgs, IDisposable
+{
+string _Message;
+public string Message
+{
+	get
+	{
+		return _Message;
+	}
+}
+public InfoMessageEventArgs(string message) : base()
+{
+// Null becomes empty, so Message is never null.
+if (string.IsNullOrEmpty(message))
+{
+	message = string.Empty;
+}
+else if (message.StartsWith("[Microsoft][ODBC SQL Server Driver][SQL Server]"))
+{
+	// Replace strips every occurrence of the prefix; messages not starting with it stay unchanged.
+	message = message.Replace("[Microsoft][ODBC SQL Server Driver][SQL Server]", string.Empty);
+}
+_Message = message;
+}
+private void ReleaseResources()
+{
+}
+protected virtual void Dispose(bool disposing)
+{
+if (disposing)
+{
+	ReleaseResources();
+}
+}
+public void Dispose()
+{
+Dispose(true);
+GC.SuppressFinalize(this);
+}
+}
+public class CommandIssuedEventArgs : EventArgs, IDisposable
+{
+string _Command;
+public string Command
+{
+	get
+	{
+		return _Command;
+	}
+}
+public CommandIssuedEventArgs(string message) : base()
+{
+_Command = message;
+}
+private void ReleaseResources()
+{
+}
+protected virtual void Dispose(bool disposing)
+{
+if (disposing)
+{
+	ReleaseResources();
+}
+}
+public void Dispose()
+{
+Dispose(true);
+GC.SuppressFinalize(this);
+}
+}
+public class VdiEngine
+{
+SqlConnection _CON;
+public SqlConnection CON
+{
+	get
+	{
+		return _CON;
+	}
+	set
+	{
+		_CON = value;
+	}
+}
+string _VDINAME;
+public string VDINAME
+{
+	get
+	{
+		return _VDINAME;
+	}
+	set
+	{
+		_VDINAME = value;
+	}
+}
+
+#region EventHandler
+public event EventHandler<InfoMessageEventArgs> InfoMessageReceived;
+protected void raise_InfoMessageReceived(object value0, InfoMessageEventArgs value1)
+{
+EventHandler<InfoMessageEventArgs> evt = null;
+// The local copy keeps a listener that unsubscribes after the null check from causing a null call.
+evt = InfoMessageReceived;
+if (evt != null)
+	evt(value0, value1);
+}
+#endregion
+
+#region EventHandler
+public event EventHandler<CommandIssuedEventArgs> CommandIssued;
+protected void raise_CommandIssued(object value0, CommandIssuedEventArgs value1)
+{
+EventHandler<CommandIssuedEventArgs> evt = null;
+evt = CommandIssued;
+if (evt != null)
+	evt(value0, value1);
+}
+#endregion
+
+private void SqlServerConnection_InfoMessage(object sender, SqlInfoMessageEventArgs e)
+{
+InfoMessageEventArgs data = null;
+data = new InfoMessageEventArgs(e.Message);
+raise_InfoMessageReceived(this, data);
+}
+private void ThreadFunc(object data)
+{
+SqlCommand cmd;
+cmd = null;
+SqlConnection SqlCon = null;
+SqlCon = _CON;
+SqlCon.InfoMessage += new SqlInfoMessageEventHandler(SqlServerConnection_InfoMessage);
+cmd = new SqlCommand(data.ToString(), SqlCon);
+cmd.CommandType = global::System.Data.CommandType.Text;
+// Zero removes the time limit, so a long backup or restore is never cut off by the client.
+cmd.CommandTimeout = 0;
+// Listeners hear of the command before Open, even if opening or running it then fails.
+raise_CommandIssued(this, new VdiDotNet.CommandIssuedEventArgs(data.ToString()));
+// Open throws if the connection is already open.
+SqlCon.Open();
+cmd.ExecuteNonQuery();
+}
+public VdiEngine()
+{
+}
+}
+}
