@@ -27,7 +27,7 @@ Public Class UserDefinedFunctions
             & QuoteArgument(CStr(WITHS).TrimEnd()) & " " & QuoteArgument(CStr(RESTORE).Trim) & " " _
             & QuoteArgument(CStr(MANUELL).Trim) & " " & QuoteArgument(CStr(FULL).Trim) & " " & QuoteArgument(CStr(RECOVERY).Trim) & " " & QuoteArgument(CStr(WWW).Trim) & " " & QuoteArgument(CStr(SIZE).Trim)
 
-            Dim vdiProcess As Process = Process.Start("""" & CStr(vdiPath).Trim & """", vdilogin)
+            Dim vdiProcess As Process = Process.Start(CStr(vdiPath).Trim, vdilogin)
             pId = vdiProcess.Id
             vdiProcess.WaitForExit()
 
