@@ -1,6 +1,8 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Threading;
+using Vdi;
 namespace VdiDotNet
 {
 public class InfoMessageEventArgs : EventArgs, IDisposable
@@ -145,6 +147,73 @@ raise_CommandIssued(this, new VdiDotNet.CommandIssuedEventArgs(data.ToString()))
 // Open throws if the connection is already open.
 SqlCon.Open();
 cmd.ExecuteNonQuery();
+}
+// Runs the command (its {0} becomes the device name) on the virtual device set VDINAME and serves the device's
+// commands from and to the stream until the command ends; an SQL error reaches the caller as SqlException.
+public void ExecuteCommand(string command, System.IO.Stream stream)
+{
+Exception error = null;
+ClientVirtualDeviceSet vds = new ClientVirtualDeviceSet();
+VDConfig config = new VDConfig();
+config.DeviceCount = 1;
+vds.Create(_VDINAME, config);
+Thread th = new Thread(delegate (object data)
+{
+	try
+	{
+		ThreadFunc(data);
+	}
+	catch (Exception ex)
+	{
+		error = ex;
+	}
+});
+th.IsBackground = true;
+try
+{
+	th.Start(String.Format(command, _VDINAME));
+	// The server opens the set while the command runs; a command that fails before ends the wait.
+	int hr;
+	while ((hr = vds.GetConfiguration(1000, out config)) == VdiError.VD_E_TIMEOUT && th.IsAlive)
+	{
+	}
+	if (hr == VdiError.NOERROR)
+	{
+		ClientVirtualDevice vd;
+		VDC_Command cmd;
+		vds.OpenDevice(_VDINAME, out vd);
+		while (vd.GetCommand(VdiError.INFINITE, out cmd) == VdiError.NOERROR)
+		{
+			int code = VdiError.ERROR_SUCCESS;
+			int done = 0;
+			switch (cmd.CommandCode)
+			{
+				case VDC.Read:
+					int n;
+					while (done < cmd.Size && (n = stream.Read(cmd.Buffer, done, cmd.Size - done)) > 0)
+						done += n;
+					if (done < cmd.Size)
+						code = VdiError.ERROR_HANDLE_EOF;
+					break;
+				case VDC.Write:
+					stream.Write(cmd.Buffer, 0, cmd.Size);
+					done = cmd.Size;
+					break;
+				case VDC.Flush:
+					stream.Flush();
+					break;
+			}
+			vd.CompleteCommand(cmd, code, done, 0);
+		}
+	}
+	th.Join();
+}
+finally
+{
+	vds.Close();
+}
+if (error != null)
+	throw error;
 }
 public VdiEngine()
 {
