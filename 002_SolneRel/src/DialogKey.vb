@@ -104,7 +104,7 @@ Public Class DialogKey
             End If
             ' A CT version without a valid key gets its own link, text and title, replacing those
             ' set above.
-            If DB_CONN.CT_Version = True And CheckLic(DB_CONN.SN) = -1 Then
+            If CTVersion = True And CheckLic(DB_CONN.SN) = -1 Then
                 LinkLabel1.Tag = "http://www.maker.example/produkte/dbsave/ctversion.aspx"
                 Label2.Text = GetResstring("LIZ_TEXT_CT")
                 Me.Text = GetResstring("LIZ_TEXT_FORM_CT")

@@ -806,5 +806,102 @@ Partial Public Class Form1
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The scheduled tasks: each starts this program with full, diff or wartung (the argument that
+    ''' Sub Main hands to ScheduledFunctions); index 0 to 2 as the groups on the tab.
+    ''' </summary>
+    Private ReadOnly TaskArg() As String = {"full", "diff", "wartung"}
+
+    Private Function TaskName(ByVal i As Integer) As String
+        Return PNAME & "_" & TaskArg(i)
+    End Function
+
+    ''' <summary>
+    ''' Which task a button, grid or grid menu item belongs to: by its group, or by the Tag (x, y, z)
+    ''' of the grid's context menu.
+    ''' </summary>
+    Private Function TaskNr(ByVal sender As Object) As Integer
+        If TypeOf sender Is ToolStripItem Then Return "xyz".IndexOf(CStr(CType(sender, ToolStripItem).Owner.Tag))
+        Return Array.IndexOf(New Control() {GroupBox_Gesamt, GroupBox_Diff, GroupBox_Wartung}, CType(sender, Control).Parent)
+    End Function
+
+    ''' <summary>
+    ''' Lists each task's schedule in its grid and shows whether it is active.
+    ''' </summary>
+    Private Sub ZeigeTasks()
+        Dim GV() As DataGridView = {GV_Gesamt, GV_Diff, GV_Wartung}
+        Dim PB() As PictureBox = {PictureBox_Gesamt, PictureBox_Diff, PictureBox_Wartung}
+        Dim Keine() As String = {"keineGesamtsicherung", "keineDifferentielleSicherung", "keineDatenbankwartung"}
+        Try
+            Using ts As New TaskService
+                For i As Integer = 0 To 2
+                    Dim t = ts.GetTask(TaskName(i))
+                    GV(i).Rows.Clear()
+                    If t IsNot Nothing Then
+                        For Each tr In t.Definition.Triggers
+                            GV(i).Rows.Add(GV(i).Rows.Count + 1, tr.ToString)
+                        Next
+                    End If
+                    If GV(i).Rows.Count = 0 Then GV(i).Rows.Add("", GetResstring(Keine(i)))
+                    PB(i).Image = If(t IsNot Nothing AndAlso t.Enabled, My.Resources.schedul_enabled, My.Resources.schedul_disabled)
+                Next
+            End Using
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Registers the task under the account chosen in LoginForm; a new one runs daily.
+    ''' </summary>
+    Private Sub TaskBearbeiten(ByVal i As Integer)
+        Dim L As New LoginForm
+        If L.ShowDialog(Me) = DialogResult.OK Then
+            Try
+                Using ts As New TaskService
+                    Dim t = ts.GetTask(TaskName(i))
+                    Dim td As TaskDefinition = If(t Is Nothing, ts.NewTask, t.Definition)
+                    If t Is Nothing Then
+                        td.Triggers.Add(New DailyTrigger With {.StartBoundary = Today.AddHours(Choose(i + 1, 22, 12, 3))})
+                        td.Actions.Add(New ExecAction(Application.ExecutablePath, TaskArg(i), Application.StartupPath))
+                    End If
+                    td.RegistrationInfo.Description = GetResstring("Task_comment_" & TaskArg(i), PNAME)
+                    If L.RadioButton1.Checked Then
+                        ts.RootFolder.RegisterTaskDefinition(TaskName(i), td, TaskCreation.CreateOrUpdate, "SYSTEM", Nothing, TaskLogonType.ServiceAccount)
+                    Else
+                        ts.RootFolder.RegisterTaskDefinition(TaskName(i), td, TaskCreation.CreateOrUpdate, L.UsernameTextBox.Text.Trim, L.PasswordTextBox.Text, TaskLogonType.Password)
+                    End If
+                End Using
+            Catch ex As UnauthorizedAccessException
+                MyMessagebox.Show(GetResstring("Task_norights"), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            End Try
+        End If
+        L.Dispose()
+        ZeigeTasks()
+    End Sub
+
+    Private Sub TaskLöschen(ByVal i As Integer)
+        Try
+            Using ts As New TaskService
+                ts.RootFolder.DeleteTask(TaskName(i), False)
+            End Using
+        Catch ex As UnauthorizedAccessException
+            MyMessagebox.Show(GetResstring("Task_norights"), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End Try
+        ZeigeTasks()
+    End Sub
+
+    Private Sub Button_Gesamt_Edit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
+        Button_Gesamt_Edit.Click, Button_Diff_Edit.Click, Button_Wartung_Edit.Click, _
+        GV_Gesamt.CellMouseDoubleClick, GV_Diff.CellMouseDoubleClick, GV_Wartung.CellMouseDoubleClick, _
+        ToolStripMenuItem3.Click, ToolStripMenuItem2.Click, ToolStripMenuItem5.Click, ToolStripMenuItem6.Click, ToolStripMenuItem8.Click, ToolStripMenuItem9.Click
+        TaskBearbeiten(TaskNr(sender))
+    End Sub
+
+    Private Sub Button_Gesamt_Delete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
+        Button_Gesamt_Delete.Click, Button_Diff_Delete.Click, Button_Wartung_Delete.Click, _
+        ToolStripMenuItem4.Click, ToolStripMenuItem7.Click, ToolStripMenuItem10.Click
+        TaskLöschen(TaskNr(sender))
+    End Sub
+
 
 End Class

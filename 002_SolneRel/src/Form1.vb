@@ -8,7 +8,6 @@ Imports System.Web
 Imports System.Net.Mail
 Imports System.Data.OleDb
 Imports System.Data.Odbc
-Imports DBSave_SQLite
 Imports Tamir
 Imports Tamir.SharpSsh
 Imports System.Data.SqlClient
@@ -233,5 +232,312 @@ Partial Public Class Form1
     Dim DBname As String
 
 #End Region
+
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        setDesignload(Me)
+        Sprache()
+        NotifyIcon1.Icon = My.Resources.service
+        LadenDBopt()
+        If DB_CONN.NoConnection And DB_CONN.ServerName.Trim <> "" Then ToolStripStatusLabel1.Text = GetResstring("load_con_err", DB_CONN.ServerName.Trim)
+    End Sub
+
+    ''' <summary>
+    ''' Captions of the window and its menus in the current language, and the texts set in code.
+    ''' </summary>
+    Private Sub Sprache()
+        SetLanguage(Me, ContextMenuStrip1, ContextMenuStrip2, ContextMenuStrip3, ContextMenuStrip4)
+        Me.Text = MNAME
+        ToolStripDDB_lang.Image = IIf(Lang = Language.Deutsch, My.Resources.uk_flag_16, My.Resources.german_flag_16)
+        ToolStripStatusLabel1.Text = GetResstring("Status_Text", MNAME, SystemInformation.ComputerName.Trim)
+        NotifyIcon1.Text = Strings.Left(ToolStripStatusLabel1.Text, 63)
+        ZeigeTasks()
+    End Sub
+
+    ''' <summary>
+    ''' Started with "hide" the window goes to the tray at once; otherwise the licence key dialog
+    ''' opens while SHOWSN is set.
+    ''' </summary>
+    Private Sub Form1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        If HideForm Then
+            Me.Hide()
+        ElseIf DB_CONN.SHOWSN Then
+            ToolStripButtonKey.PerformClick()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closing the window only hides it to the tray, unless the program is being ended.
+    ''' </summary>
+    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Not STOPSOFORT And e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            ToolStripButtonTray.PerformClick()
+        Else
+            NotifyIcon1.Visible = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows in the tray icon the state that the scheduled runs leave (1 warning, 2 error).
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        Select Case CStr(REG_GetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "ERRMSG", "STATE", "0"))
+            Case "1" : NotifyIcon1.Icon = My.Resources.serviceexclamation
+            Case "2" : NotifyIcon1.Icon = My.Resources.errorimg
+        End Select
+    End Sub
+
+    Private Sub MenuItem_show_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_show.Click, NotifyIcon1.DoubleClick
+        Me.Show()
+        Me.WindowState = FormWindowState.Normal
+        Me.Activate()
+    End Sub
+
+    Private Sub ToolStripButtonTray_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonTray.Click
+        If SpeichernAbfrage() Then Me.Hide()
+    End Sub
+
+    Private Sub MenuItem_end_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_end.Click, ToolStripButtonEnd.Click
+        If Not SpeichernAbfrage() Then Exit Sub
+        If MyMessagebox.Show(GetResstring("endAbfrage", MNAME), PNAME, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Exit Sub
+        STOPSOFORT = True
+        Me.Close()
+    End Sub
+
+    Private Sub ToolStripButtonSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonSave.Click, ButtonDBSettings.Click, ButtonDBSettings_1.Click, ButtonDBSettings_2.Click, ButtonDBSettings_3.Click
+        SichernDBopt()
+    End Sub
+
+    Private Sub ToolStripMenuItem_Deutsch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Deutsch.Click, ToolStripMenuItem_English.Click
+        Lang = IIf(sender Is ToolStripMenuItem_Deutsch, Language.Deutsch, Language.English)
+        ÄnderungLang = True
+        Sprache()
+    End Sub
+
+    ''' <summary>
+    ''' The licence key dialog; the check stays in force, a new key takes effect through READCONN.
+    ''' </summary>
+    Private Sub ToolStripButtonKey_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonKey.Click
+        Dim F As New DialogKey
+        If F.ShowDialog(Me) = DialogResult.OK Then
+            READCONN()
+            Darstellen()
+        End If
+        F.Dispose()
+    End Sub
+
+    Private Sub HilfeToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HilfeToolStripMenuItem.Click, IndexToolStripMenuItem.Click, SuchenToolStripMenuItem.Click, MenuItem_Help.Click
+        Try
+            Help.ShowHelp(Me, Helpfile, IIf(sender Is IndexToolStripMenuItem, HelpNavigator.Index, IIf(sender Is SuchenToolStripMenuItem, HelpNavigator.Find, HelpNavigator.TableOfContents)))
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Sub ToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click, MenuItem_Info.Click
+        Dim F As New FormImpressum
+        F.ShowDialog(Me)
+        F.Dispose()
+    End Sub
+
+    Private Sub MenuItem_SaveDB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_SaveDB.Click, MenuItem_SaveDB1.Click
+        If SpeichernAbfrage() Then M_Backup.Backup(Me)
+    End Sub
+
+    Private Sub MenuItem_Wartung_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_Wartung.Click, MenuItem_Wartung1.Click
+        M_Backup.Wartung(Me)
+    End Sub
+
+    Private Sub MenuItem_RestoreDB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_RestoreDB.Click, MenuItem_RestoreDB1.Click
+        Dim F As New Form2
+        F.ShowDialog(Me)
+        F.Dispose()
+    End Sub
+
+    Private Sub MenuItem_RestoreDBOther_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem_RestoreDBOther.Click, MenuItem_RestoreDBOther1.Click
+        Dim F As New Form3
+        F.ShowDialog(Me)
+        F.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Tests the connection with the server, login and authentication of that tab as entered.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click, Button1_1.Click, Button1_2.Click, Button1_3.Click
+        Dim i As Integer = Array.IndexOf(New Object() {Button1, Button1_1, Button1_2, Button1_3}, sender)
+        Dim SN() As KryptonComboBox = {ComboBoxInstance, ComboBoxInstance_1, ComboBoxInstance_2, ComboBoxInstance_3}
+        Dim WA() As KryptonCheckBox = {CheckBox1, CheckBox1_1, CheckBox1_2, CheckBox1_3}
+        Dim U() As KryptonTextBox = {TextBox1, TextBox1_1, TextBox1_2, TextBox1_3}
+        Dim P() As KryptonTextBox = {TextBox2, TextBox2_1, TextBox2_2, TextBox2_3}
+        Dim C As DB_CONN_STRUCTURE
+        C.ServerName = SN(i).Text
+        C.ISec = WA(i).Checked
+        C.UID = U(i).Text
+        C.PW = P(i).Text
+        Cursor = Cursors.WaitCursor
+        Dim OK As Boolean = CONN_TEST(C)
+        Cursor = Cursors.Default
+        If OK Then
+            MyMessagebox.Show(GetResstring("Test_conn_true", C.ServerName.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+        Else
+            MyMessagebox.Show(GetResstring("Test_conn_false", C.ServerName.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The own IP that a remote server of that tab reaches this computer at.
+    ''' </summary>
+    Private Sub BIP_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BIP.Click, BIP_1.Click, BIP_2.Click, BIP_3.Click
+        Dim L() As KryptonLabel = {L_IP, L_IP_1, L_IP_2, L_IP_3}
+        Dim F As New FormIP
+        F.Rserver = Array.IndexOf(New Object() {BIP, BIP_1, BIP_2, BIP_3}, sender)
+        F.ThisIP = L(F.Rserver).Text.Trim
+        If F.ShowDialog(Me) = DialogResult.OK Then L(F.Rserver).Text = F.KryptonComboBox1.Text.Trim
+        F.Dispose()
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click, ButtonTemp.Click
+        Dim T As KryptonTextBox = IIf(sender Is Button3, TextBoxDir, TextBoxTemp)
+        Dim s As String = GetFolderName(T.Text.Trim)
+        If s <> "" Then T.Text = s
+    End Sub
+
+    ''' <summary>
+    ''' The program to run before (Button7) or after (Button8) a backup.
+    ''' </summary>
+    Private Sub Button7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button7.Click, Button8.Click
+        Dim T As KryptonTextBox = IIf(sender Is Button7, TextBoxTaskvor, TextBoxTasknach)
+        OpenFileDialog1.Title = GetResstring("OPENFILE_Title")
+        OpenFileDialog1.Filter = GetResstring("OPENFILE_filter")
+        OpenFileDialog1.FileName = T.Text.Trim
+        If OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then T.Text = OpenFileDialog1.FileName
+    End Sub
+
+    ''' <summary>
+    ''' Extra paths to back up; SichernDBopt saves them from DB_CONN.ZPATHS.
+    ''' </summary>
+    Private Sub Button6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button6.Click
+        Dim F As New FormPATHS
+        F.ZPATHSTMP = DB_CONN.ZPATHS
+        If F.ShowDialog(Me) = DialogResult.OK Then
+            DB_CONN.ZPATHS = F.ZPATHSTMP
+            LBPATHS.Items.Clear()
+            If DB_CONN.ZPATHS IsNot Nothing Then LBPATHS.Items.AddRange(DB_CONN.ZPATHS)
+            SubÄnderung(True)
+        End If
+        F.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' SSL wants another SMTP port than plain mail: offers to change it.
+    ''' </summary>
+    Private Sub CheckBox_ssl_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox_ssl.Click
+        Dim Port As Integer = IIf(CheckBox_ssl.Checked, 587, 25)
+        If UD_smtp_port.Value <> Port AndAlso MyMessagebox.Show(GetResstring("Change_smtpport", Port.ToString), PNAME, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then UD_smtp_port.Value = Port
+    End Sub
+
+    ''' <summary>
+    ''' Sends a test mail with the SMTP settings as entered.
+    ''' </summary>
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
+        If IsValidMAIL(False) = False Then Exit Sub
+        Try
+            Cursor = Cursors.WaitCursor
+            Dim Sendsmtp As New SmtpClient(TB_smtp_server.Text.Trim, Convert.ToInt32(UD_smtp_port.Value))
+            Sendsmtp.Timeout = 60000
+            Sendsmtp.EnableSsl = CheckBox_ssl.Checked
+            If TB_smtp_user.Text.Trim <> "" Then Sendsmtp.Credentials = New System.Net.NetworkCredential(TB_smtp_user.Text.Trim, TB_smtp_pw.Text.Trim)
+            Dim Sendmail As New MailMessage
+            Sendmail.From = New MailAddress(TB_smtp_absender.Text.Trim)
+            If TB_smtp_empfaenger1.Text.Trim <> "" Then Sendmail.To.Add(New MailAddress(TB_smtp_empfaenger1.Text.Trim))
+            If TB_smtp_empfaenger2.Text.Trim <> "" Then Sendmail.To.Add(New MailAddress(TB_smtp_empfaenger2.Text.Trim))
+            Sendmail.Subject = GetResstring("isMail_subject_Mail", PNAME, SystemInformation.ComputerName.Trim)
+            Sendmail.BodyEncoding = System.Text.Encoding.UTF8
+            Sendmail.Body = GetResstring("Mail_test_erfolg_body", PNAME, SystemInformation.ComputerName.Trim)
+            Sendsmtp.Send(Sendmail)
+            Cursor = Cursors.Default
+            MyMessagebox.Show(Sendmail.Body, PNAME, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+        Catch ex As Exception
+            Cursor = Cursors.Default
+            MyMessagebox.Show(ex.Message, PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Logs in to the FTP, FTPS or SFTP server as entered (the server text carries the port) and
+    ''' lists the folder LabelFTP names.
+    ''' </summary>
+    Private Sub B_FTPTest_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles B_FTPTest.Click
+        If LabelFTP.Text.Trim = "" Then LabelFTP.Text = "/"
+        Cursor = Cursors.WaitCursor
+        LVFTP.Items.Clear()
+        Try
+            If RBFTP3.Checked Then
+                Dim CS As New SFTP_Class(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim)
+                CS.Connect()
+                LVFTP.Items.Add("..", 0)
+                For Each Item As String In CS.GetFileList(LabelFTP.Text.Trim)
+                    Dim N() As String = Item.Split(New String() {"::"}, StringSplitOptions.None)
+                    If N(0) <> "." And N(0) <> ".." Then LVFTP.Items.Add(N(0), IIf(N(1) = "d", 1, -1))
+                Next
+                CS.Close()
+            Else
+                Dim F As New ftpclient(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim, RBFTP2.Checked)
+                Dim L() As ftpclient.FTPDetaill = F.directoryListDetail(LabelFTP.Text.Trim)
+                ' ftpclient keeps its errors: an empty answer counts as failed.
+                If L Is Nothing Then Throw New Exception
+                LVFTP.Items.Add("..", 0)
+                For Each D As ftpclient.FTPDetaill In L
+                    LVFTP.Items.Add(IIf(D.File, D.NameOnly, D.Name), IIf(D.File, -1, 1))
+                Next
+            End If
+        Catch ex As Exception
+            MyMessagebox.Show(GetResstring("Test_ftp_false", TB_FTPServer.Text.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End Try
+        Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' Opens the double-clicked folder (or ".." its parent) as the FTP folder and lists it.
+    ''' </summary>
+    Private Sub LVFTP_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles LVFTP.DoubleClick
+        If LVFTP.SelectedItems.Count = 0 Then Exit Sub
+        Dim Dir As String = LabelFTP.Text.Trim.TrimEnd("/"c)
+        Select Case LVFTP.SelectedItems(0).ImageIndex
+            Case 0 : LabelFTP.Text = Dir.Substring(0, Dir.LastIndexOf("/"c) + 1)
+            Case 1 : LabelFTP.Text = Dir & "/" & LVFTP.SelectedItems(0).Text & "/"
+            Case Else : Exit Sub
+        End Select
+        B_FTPTest.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' The write test of the scheduled runs (IS_FTP_WRITE_Dienst) with the settings as entered:
+    ''' uploads TESTFTP.txt into the FTP folder and deletes it again.
+    ''' </summary>
+    Private Sub B_FTPTestWrite_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles B_FTPTestWrite.Click
+        Dim template As String = LabelFTP.Text.Trim() + If(LabelFTP.Text.Trim().EndsWith("/"), "", "/") + "DBSAVEtest.txt"
+        Dim Quelle As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "TESTFTP.txt")
+        Cursor = Cursors.WaitCursor
+        Try
+            If RBFTP3.Checked Then
+                Dim CS As New SFTP_Class(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim)
+                CS.Connect()
+                If CS.FileExist(template) Then CS.FileDelete(template)
+                CS.Put(Quelle, template)
+                If CS.FileExist(template) Then CS.FileDelete(template)
+                CS.Close()
+            Else
+                Dim F As New ftpclient(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim, RBFTP2.Checked)
+                If F.FtpFileExists(template) Then F.FtpDelete(template)
+                If F.upload(Quelle, template) <> "" Then Throw New Exception
+                If F.FtpFileExists(template) Then F.FtpDelete(template)
+            End If
+            Cursor = Cursors.Default
+            MyMessagebox.Show(GetResstring("Test_ftp_write_true", TB_FTPServer.Text.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+        Catch ex As Exception
+            Cursor = Cursors.Default
+            MyMessagebox.Show(GetResstring("Test_ftp_write_false", TB_FTPServer.Text.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End Try
+    End Sub
 
 End Class

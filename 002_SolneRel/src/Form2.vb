@@ -1044,6 +1044,80 @@ nexterror:
         End Try
     End Function
     ''' <summary>
+    ''' Lists the backups of the chosen database in LV1, from the backup folder in file mode or from
+    ''' the FTP or SFTP folder in ftp and both mode, ordered by SFILE: each full backup before its
+    ''' differentials. Full rows are named by their ID, differential rows "SUB_" plus that ID.
+    ''' </summary>
+    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim Names As New List(Of String)
+        Dim Files As New List(Of SFILE)
+        Dim Server As String = ""
+        Dim SDir As String
+        Dim Remote As Boolean = DB_CONN.BACKUPMODE.ToLower.Trim = "ftp" Or DB_CONN.BACKUPMODE.ToLower.Trim = "both"
+        Try
+            LV1.Items.Clear()
+            If ComboBox1.SelectedItem Is Nothing Then Exit Sub
+            If RB_3.Checked Then Server = DB_CONN.ServerName_3
+            If RB_2.Checked Then Server = DB_CONN.ServerName_2
+            If RB_1.Checked Then Server = DB_CONN.ServerName_1
+            If RB.Checked Then Server = DB_CONN.ServerName
+            If Server.Trim = "" Then Exit Sub
+            Dim DBName As String = CStr(ComboBox1.SelectedItem).Trim
+            Cursor.Current = Cursors.WaitCursor
+            If Remote Then
+                SDir = DB_CONN.FTP_DIR & CStr(IIf(DB_CONN.FTP_DIR.Trim.EndsWith("/"), "", "/")).Trim & Server.Trim.Replace("\", "@")
+                If DB_CONN.BackupOwnDir Then SDir &= "/" & DBName
+                If DB_CONN.FTP_MODE = 2 Then
+                    Dim SFTP As New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                    SFTP.Connect()
+                    For Each F As String In SFTP.GetFileList(SDir)
+                        If F.Split(New String() {"::"}, StringSplitOptions.None)(1).Trim.ToLower = "f" Then Names.Add(F.Split(New String() {"::"}, StringSplitOptions.None)(0).Trim)
+                    Next
+                    SFTP.Close()
+                Else
+                    Dim FTPC As ftpclient = Nothing
+                    FTPC = GETFTPS(FTPC)
+                    Dim FD() As ftpclient.FTPDetaill = FTPC.directoryListDetail(SDir)
+                    If FD IsNot Nothing Then
+                        For Each D As ftpclient.FTPDetaill In FD
+                            If D.File Then Names.Add(D.NameOnly)
+                        Next
+                    End If
+                End If
+            Else
+                SDir = IO.Path.Combine(DB_CONN.BACKUPPATH, Server.Trim.Replace("\", "@"))
+                If DB_CONN.BackupOwnDir Then SDir = IO.Path.Combine(SDir, DBName)
+                Dim FL() As String = DirSearch(SDir, "*.gsb")
+                If FL IsNot Nothing Then Names.AddRange(FL)
+            End If
+            ' Names look like <db>__FULL|DIFF__<id>__<yyyy-MM-dd HH-mm-ss>__.gsb.
+            For Each N As String In Names
+                Dim P() As String = IO.Path.GetFileNameWithoutExtension(N).Split(New String() {"__"}, StringSplitOptions.None)
+                Dim D As Date
+                If P.Length > 3 AndAlso P(0).Trim.ToLower = DBName.ToLower AndAlso (P(1).ToUpper = "FULL" Or P(1).ToUpper = "DIFF") AndAlso IsNumeric(P(2)) AndAlso
+                    Date.TryParseExact(P(3).Trim, "yyyy-MM-dd HH-mm-ss", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, D) Then
+                    Files.Add(New SFILE(CInt(P(2)), P(1).ToUpper = "DIFF", D, N))
+                End If
+            Next
+            Files.Sort()
+            For Each S As SFILE In Files
+                Dim L As ListViewItem = LV1.Items.Add(IO.Path.GetFileName(S.File))
+                Dim DS As String = S.Datum.ToString("dd.MM.yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+                L.Name = CStr(IIf(S.Neben, "SUB_", "")) & S.Nr.ToString
+                L.ImageIndex = CInt(IIf(S.Neben, 1, 0))
+                L.SubItems.Add(S.Nr.ToString)
+                L.SubItems.Add(CStr(IIf(S.Neben, "", DS)))
+                L.SubItems.Add(CStr(IIf(S.Neben, DS, "")))
+                L.Tag = IIf(Remote, IO.Path.GetFileNameWithoutExtension(S.File), S.File)
+            Next
+            Cursor.Current = Cursors.Default
+        Catch ex As Exception
+            Cursor.Current = Cursors.Default
+            MyMessagebox.Show(Err.Description, "", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Collects the files matching Pattern (all files when it is empty) in sDir and every
     ''' subfolder. arrList is Static, so the recursive calls append to the same array. The outer
     ''' call (FirstDummy False) clears it and adds sDir's own files. Each level then adds the files

@@ -1,5 +1,11 @@
 Public Class FormImpressum
 
+    ' Values of M_CCollection.Lang.
+    Private Enum Lang
+        German = 0
+        English = 1
+    End Enum
+
     Public Sub New()
         InitializeComponent()
     End Sub

@@ -39,7 +39,7 @@ Public Class InstallerShortcut
     ''' <summary>
     ''' Creates or overwrites the .lnk at sLinkFile through Shell32. Because of On Error Resume
     ''' Next, any failing step is skipped silently and the method never throws. sLinkFile must be a
-    ''' full path containing a backslash.
+    ''' full path containing a directory separator.
     ''' </summary>
     Public Sub CreateShortcut ( _
         ByVal sLinkFile As String, _
@@ -62,8 +62,8 @@ Public Class InstallerShortcut
         Dim sFileName As String
         On Error Resume Next
         ' '    // Ordner und Datei aussortieren.
-        sPath = Left$(sLinkFile, InStrRev(sLinkFile, "\") - 1)
-        sFileName = Mid$(sLinkFile, InStrRev(sLinkFile, "\") + 1)
+        sPath = Left$(sLinkFile, InStrRev(sLinkFile, IO.Path.DirectorySeparatorChar) - 1)
+        sFileName = Mid$(sLinkFile, InStrRev(sLinkFile, IO.Path.DirectorySeparatorChar) + 1)
         ' '    // Prüfen ob Datei reinen Chars entspricht.
         iLinkFile = FreeFile()
         ' Opening for output creates the file, or empties an existing one, so the Shell folder has

@@ -5,7 +5,6 @@ Imports Microsoft.Win32.TaskScheduler
 Imports System.Environment
 Imports System.Data.SqlTypes
 Imports System.Security.Cryptography.X509Certificates
-Imports Interop
 
 Partial Module M_Backup
 

@@ -9,6 +9,7 @@ Imports Microsoft.Win32.TaskScheduler
 Imports System.Text
 
 Partial Module M_Backup
+    Private mWorkerIsRunning As Boolean
 
     ''' <summary>
     ''' Runs the pre task, one manual full backup of every configured database on up to four server

@@ -33,12 +33,12 @@ Partial Module M_Backup_Dienst
             End If
 
             Dim f As New ftpclient(M_Dbfunction.DB_CONN.FTP_SERVER.Trim(), M_Dbfunction.DB_CONN.FTP_USER.Trim(), _
-                                       M_Dbfunction.DB_CONN.FTP_PW.Trim(), M_Dbfunction.DB_CONN.FTP_SSL)
+                                       M_Dbfunction.DB_CONN.FTP_PW.Trim(), M_Dbfunction.DB_CONN.FTP_MODE = 1)
             If f.FtpFileExists(template) = True Then
                 f.FtpDelete(template)
             End If
 
-            f.upload(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "TESTFTP.txt"), template)
+            If f.upload(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "TESTFTP.txt"), template) <> "" Then Exit Function
             If f.FtpFileExists(template) = True Then
                 f.FtpDelete(template)
             End If

@@ -5,7 +5,7 @@ Partial Module M_Backup_Dienst
 #Region "Functions"
 
     ' ---------------- Benötigte Funktionen
-    Private Aufgaben, bl_Full, bl_Diff As Boolean
+    Private Aufgaben, bl_Full, bl_Diff, aktiv As Boolean
 
     ''' <summary>
     ''' Ausführen der gewünnschten Funktionen

@@ -7,6 +7,15 @@ Module M_CCollection
     ''' </summary>
     Public Lang As Integer = 1
     ''' <summary>
+    ''' Values of Lang and of GetResstringByLang's Language, under the names the callers use.
+    ''' </summary>
+    Public Enum LANGUAGE
+        de_DE = 0
+        en_EN = 1
+        Deutsch = 0
+        English = 1
+    End Enum
+    ''' <summary>
     ''' Looks up NameRes in the German table when Language is 0 and in the English table for any
     ''' other value. It returns an empty string whenever anything fails: a missing resource makes
     ''' GetString return Nothing and the Replace call throws, and too few arguments overrun PA.

@@ -420,7 +420,7 @@ Module MyTcpListener
                             Exit While
                         End If
                         fifosiin = fs.Read(Buffer, 0, Buffersizes)
-                        networkStream.Write(Buffer, 0, Buffersizes)
+                        networkStream.Write(Buffer, 0, fifosiin)
                         fifosi += fifosiin
 
                     End While
