@@ -5,15 +5,19 @@ cd "$(dirname "$0")/.."
 dotnet build Backend.sln -nologo -v q
 export MONO_IOMAP=all
 # The SQL Server stand-in (stubs/SqlServer) on a free port with a temp data folder; tests read SQLSTANDIN_*.
+# Its login is blank: SolneRel's stored user and password read back blank while their key is the hidden placeholder.
 export SQLSTANDIN_PORT=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
-export SQLSTANDIN_USER=sa SQLSTANDIN_PASSWORD=StandIn-1 SQLSTANDIN_DATA=$(mktemp -d)
+export SQLSTANDIN_USER= SQLSTANDIN_PASSWORD= SQLSTANDIN_DATA=$(mktemp -d)
 mono stubs/SqlServer/bin/Debug/SqlServer.exe --port "$SQLSTANDIN_PORT" --data "$SQLSTANDIN_DATA" --user "$SQLSTANDIN_USER" --password "$SQLSTANDIN_PASSWORD" >"$SQLSTANDIN_DATA.log" 2>&1 &
 sqlstandin=$!
-trap 'kill $sqlstandin 2>/dev/null; rm -rf "$SQLSTANDIN_DATA" "$SQLSTANDIN_DATA.log"' EXIT
+# The real FTP, FTPS, SMTP and SFTP peers on 127.0.0.1; registry and event log in temp stores.
+. tests/peers.sh
+export MONO_REGISTRY_PATH=$(mktemp -d) MONO_EVENTLOG_TYPE=local:$(mktemp -d)
+trap 'kill $sqlstandin 2>/dev/null; peers_stop; rm -rf "$SQLSTANDIN_DATA" "$SQLSTANDIN_DATA.log" "$MONO_REGISTRY_PATH" "${MONO_EVENTLOG_TYPE#local:}"' EXIT
 for i in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$SQLSTANDIN_PORT") 2>/dev/null && break; sleep 0.2; done
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 set +e
-mono "$runner" tests/bin/VbTests/VbTests.dll tests/bin/CsTests/CsTests.dll -noappdomain -parallel none -xml tests/bin/results.xml
+xvfb-run -a mono "$runner" tests/bin/VbTests/VbTests.dll tests/bin/CsTests/CsTests.dll -noappdomain -parallel none -xml tests/bin/results.xml
 rc=$?
 set -e
 python3 - <<'PY'

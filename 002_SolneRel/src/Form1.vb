@@ -470,11 +470,11 @@ Partial Public Class Form1
         If LabelFTP.Text.Trim = "" Then LabelFTP.Text = "/"
         Cursor = Cursors.WaitCursor
         LVFTP.Items.Clear()
+        LVFTP.Items.Add("..", 0)
         Try
             If RBFTP3.Checked Then
                 Dim CS As New SFTP_Class(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim)
                 CS.Connect()
-                LVFTP.Items.Add("..", 0)
                 For Each Item As String In CS.GetFileList(LabelFTP.Text.Trim)
                     Dim N() As String = Item.Split(New String() {"::"}, StringSplitOptions.None)
                     If N(0) <> "." And N(0) <> ".." Then LVFTP.Items.Add(N(0), IIf(N(1) = "d", 1, -1))
@@ -485,7 +485,6 @@ Partial Public Class Form1
                 Dim L() As ftpclient.FTPDetaill = F.directoryListDetail(LabelFTP.Text.Trim)
                 ' ftpclient keeps its errors: an empty answer counts as failed.
                 If L Is Nothing Then Throw New Exception
-                LVFTP.Items.Add("..", 0)
                 For Each D As ftpclient.FTPDetaill In L
                     LVFTP.Items.Add(IIf(D.File, D.NameOnly, D.Name), IIf(D.File, -1, 1))
                 Next
