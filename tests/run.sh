@@ -8,7 +8,9 @@ export MONO_IOMAP=all
 # Its login is blank: SolneRel's stored user and password read back blank while their key is the hidden placeholder.
 export SQLSTANDIN_PORT=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
 export SQLSTANDIN_USER= SQLSTANDIN_PASSWORD= SQLSTANDIN_DATA=$(mktemp -d)
-mono stubs/SqlServer/bin/Debug/SqlServer.exe --port "$SQLSTANDIN_PORT" --data "$SQLSTANDIN_DATA" --user "$SQLSTANDIN_USER" --password "$SQLSTANDIN_PASSWORD" >"$SQLSTANDIN_DATA.log" 2>&1 &
+# master's file is master.mdf in the data folder, so remote slots find REMOTEDBAVE in its DBS_DD (README install step).
+mkdir "$SQLSTANDIN_DATA/DBS_DD" && cp 003_REMOTEDBAVE/src/bin/Debug/{REMOTEDBAVE.exe,REMOTEDBAVE.exe.config,VdiDotNet.dll,Vdi.dll} "$SQLSTANDIN_DATA/DBS_DD/"
+mono stubs/SqlServer/bin/Debug/SqlServer.exe --port "$SQLSTANDIN_PORT" --data "$SQLSTANDIN_DATA" --user "$SQLSTANDIN_USER" --password "$SQLSTANDIN_PASSWORD" --masterfile master.mdf >"$SQLSTANDIN_DATA.log" 2>&1 &
 sqlstandin=$!
 # The real FTP, FTPS, SMTP and SFTP peers on 127.0.0.1; registry and event log in temp stores.
 . tests/peers.sh

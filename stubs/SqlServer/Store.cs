@@ -181,6 +181,14 @@ namespace SqlStandIn
 
         public static void Delete(Database d) => File.Delete(FileOf(d.Name));
 
+        /// <summary>Sets the file name master reports as its data file (sysdatabases.filename).</summary>
+        public static void SetMasterFile(string name)
+        {
+            var m = Find("master");
+            m.Files.First(f => f.Type == "D").PhysicalName = name;
+            Save(m);
+        }
+
         /// <summary>Creates master, tempdb, model and msdb when missing.</summary>
         public static void EnsureSystem()
         {
