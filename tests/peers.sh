@@ -10,11 +10,16 @@ PEERS_DIR=$(mktemp -d /tmp/peers.XXXXXX)
 chmod 755 "$PEERS_DIR"
 _py=/usr/bin/python3
 _free_port() { "$_py" -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1",0)); print(s.getsockname()[1])'; }
+# The window's SMTP port field ends at 12000, so the SMTP peer takes a port below that.
+_free_smtp_port() { "$_py" -c 'import socket, random
+for p in random.sample(range(10000, 12000), 2000):
+    try: socket.socket().bind(("127.0.0.1", p)); print(p); break
+    except OSError: pass'; }
 _wait_port() { for _ in $(seq 100); do "$_py" -c "import socket; socket.create_connection(('127.0.0.1',$1),1)" 2>/dev/null && return 0; sleep 0.1; done; echo "peers.sh: port $1 did not open" >&2; return 1; }
 
 export PEERS_DIR FTP_USER=ftptest FTP_PASSWORD= FTP_ROOT="$PEERS_DIR/ftp" SMTP_MAILDIR="$PEERS_DIR/mail"
 export SFTP_USER=sftptest SFTP_PASSWORD= SFTP_ROOT="$PEERS_DIR/sftp" XDG_CONFIG_HOME="$PEERS_DIR/xdg"
-export FTP_PORT=$(_free_port) FTPS_PORT=$(_free_port) SMTP_PORT=$(_free_port) SFTP_PORT=$(_free_port)
+export FTP_PORT=$(_free_port) FTPS_PORT=$(_free_port) SMTP_PORT=$(_free_smtp_port) SFTP_PORT=$(_free_port)
 mkdir -p "$FTP_ROOT" "$SFTP_ROOT" "$XDG_CONFIG_HOME"
 
 # FTPS certificate for 127.0.0.1, made trusted for Mono through the store under XDG_CONFIG_HOME.

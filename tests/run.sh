@@ -17,7 +17,9 @@ sqlstandin=$!
 export MONO_REGISTRY_PATH=$(mktemp -d) MONO_EVENTLOG_TYPE=local:$(mktemp -d)
 trap 'kill $sqlstandin 2>/dev/null; peers_stop; rm -rf "$SQLSTANDIN_DATA" "$SQLSTANDIN_DATA.log" "$MONO_REGISTRY_PATH" "${MONO_EVENTLOG_TYPE#local:}"' EXIT
 for i in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$SQLSTANDIN_PORT") 2>/dev/null && break; sleep 0.2; done
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+# The runner runs from the VB tests' folder: it is the entry assembly, so that is the program's folder (TESTFTP.txt).
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/bin/VbTests/
+runner=tests/bin/VbTests/xunit.console.exe
 set +e
 xvfb-run -a mono "$runner" tests/bin/VbTests/VbTests.dll tests/bin/CsTests/CsTests.dll -noappdomain -parallel none -xml tests/bin/results.xml
 rc=$?

@@ -7,7 +7,8 @@ Imports SolneRel
 
 ''' <summary>
 ''' The main window: its settings saved and loaded again, the mail check, back up now and the
-''' scheduled tasks. The window is built but not shown; its handlers are called as the events would.
+''' scheduled tasks; the connection, FTP and mail tests, language, maintenance now and the tray.
+''' The window is built but not shown (but for the tray); its handlers are called as the events would.
 ''' </summary>
 Public Class Form1Tests
 
@@ -148,5 +149,108 @@ Public Class Form1Tests
             Assert.Null(TS.GetTask(PNAME & "_diff"))
         End Using
         F.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionTestRefusesAWrongLoginAndAcceptsTheRightOne()
+        Fresh()
+        Dim F As New Form1
+        F.ComboBoxInstance.Text = Server : F.CheckBox1.Checked = False
+        F.TextBox1.Text = "nobody" : F.TextBox2.Text = Env("SQLSTANDIN_PASSWORD")
+        Dim Texts As List(Of String) = WithDialogs(Sub() Call_(F, "Button1_Click", F.Button1, EventArgs.Empty))
+        F.TextBox1.Text = Env("SQLSTANDIN_USER")
+        Texts.AddRange(WithDialogs(Sub() Call_(F, "Button1_Click", F.Button1, EventArgs.Empty)))
+
+        F.Dispose()
+        Assert.Equal({GetResstring("Test_conn_false", Server), GetResstring("Test_conn_true", Server)}, Texts)
+    End Sub
+
+    <Fact>
+    Public Sub FtpLoginListsTheFolderAndTheWriteTestPasses()
+        Fresh()
+        Dim Folder As String = "ftp" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Directory.CreateDirectory(Path.Combine(Env("FTP_ROOT"), Folder, "sub"))
+        File.WriteAllText(Path.Combine(Env("FTP_ROOT"), Folder, "a.txt"), "a")
+        Dim F As New Form1
+        F.RBFTP1.Checked = True : F.TB_FTPServer.Text = "127.0.0.1:" & Env("FTP_PORT") : F.LabelFTP.Text = "/" & Folder & "/"
+        F.TB_FTPName.Text = Env("FTP_USER") : F.TB_FTPPW.Text = Env("FTP_PASSWORD")
+
+        Dim Texts As List(Of String) = WithDialogs(Sub() Call_(F, "B_FTPTest_Click", F.B_FTPTest, EventArgs.Empty))
+        Dim Listed As String() = F.LVFTP.Items.Cast(Of ListViewItem).Select(Function(I) I.Text & ":" & I.ImageIndex).ToArray()
+        Texts.AddRange(WithDialogs(Sub() Call_(F, "B_FTPTestWrite_Click", F.B_FTPTestWrite, EventArgs.Empty)))
+
+        F.Dispose()
+        Assert.Equal({"..:0", "sub:1", "a.txt:-1"}, Listed)
+        Assert.Equal({GetResstring("Test_ftp_write_true", F.TB_FTPServer.Text)}, Texts)
+        Assert.Contains("STOR " & Path.Combine(Env("FTP_ROOT"), Folder, "DBSAVEtest.txt") & " completed=1", File.ReadAllText(Path.Combine(Env("PEERS_DIR"), "ftp.log")))
+    End Sub
+
+    <Fact>
+    Public Sub TestMailReachesTheSmtpServer()
+        Fresh()
+        Dim F As New Form1
+        F.TB_smtp_server.Text = "127.0.0.1" : F.UD_smtp_port.Value = CInt(Env("SMTP_PORT"))
+        F.TB_smtp_absender.Text = "backup@example.org" : F.TB_smtp_empfaenger1.Text = "admin@example.org"
+
+        Dim Texts As List(Of String) = WithDialogs(Sub() Call_(F, "Button2_Click", F.Button2, EventArgs.Empty))
+
+        F.Dispose()
+        Dim Body As String = GetResstring("Mail_test_erfolg_body", PNAME, SystemInformation.ComputerName.Trim)
+        Assert.Equal({Body}, Texts)
+        Assert.Single(Mails(Body))
+    End Sub
+
+    <Fact>
+    Public Sub LanguageMenuSwitchesTheCaptionsAndTheSavedLanguage()
+        Fresh()
+        READCONN()
+        Dim F As New Form1
+        Call_(F, "LadenDBopt")
+
+        Call_(F, "ToolStripMenuItem_Deutsch_Click", F.ToolStripMenuItem_English, EventArgs.Empty)
+        Dim English As String = F.GroupBox7.Text
+        WithDialogs(Sub() Call_(F, "ToolStripButtonSave_Click", F.ToolStripButtonSave, EventArgs.Empty))
+        Dim Saved As String = RegNet.REG_GetValue(RegNet.RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "OPTIONEN", "LANG", "", False)
+        Call_(F, "ToolStripMenuItem_Deutsch_Click", F.ToolStripMenuItem_Deutsch, EventArgs.Empty)
+
+        F.Dispose()
+        Assert.Equal({"FTP- settings", "1", "FTP- Einstellungen", "0"}, {English, Saved, F.GroupBox7.Text, CStr(M_CCollection.Lang)})
+    End Sub
+
+    <Fact>
+    Public Sub MaintenanceNowRebuildsAFragmentedIndex()
+        Fresh()
+        Dim A As String = NewDatabase(1)
+        List("DATABASES", A)
+        Sql("USE [" & A & "]" & vbLf & "CREATE INDEX ix ON dbo.T (v)")
+        Dim DbFile As String = Path.Combine(Env("SQLSTANDIN_DATA"), A & ".db")
+        File.WriteAllText(DbFile, File.ReadAllText(DbFile).Replace("[ix] 0", "[ix] 42.5"))
+        READCONN()
+        Dim F As New Form1
+
+        Dim Texts As List(Of String) = WithDialogs(Sub() Call_(F, "MenuItem_Wartung_Click", F.MenuItem_Wartung, EventArgs.Empty))
+
+        F.Dispose()
+        Assert.Contains("[ix] 0" & vbLf, File.ReadAllText(DbFile).Replace(vbCr, ""))
+        Assert.Contains("REBUILD", Texts.Single())
+    End Sub
+
+    <Fact>
+    Public Sub ClosingHidesTheWindowToTheTrayUntilTheUserExits()
+        Fresh()
+        Opt("SHOWSN", "0")
+        READCONN()
+        Dim F As New Form1
+        F.Show()
+        Application.DoEvents()
+
+        F.Close()
+        Dim Hidden As Boolean = Not F.Visible And Not F.IsDisposed
+        Call_(F, "MenuItem_show_Click", F.MenuItem_show, EventArgs.Empty)
+        Dim ShownAgain As Boolean = F.Visible
+        Dim Texts As List(Of String) = WithDialogs(Sub() Call_(F, "MenuItem_end_Click", F.MenuItem_end, EventArgs.Empty), Answer:=DialogResult.Yes)
+
+        Assert.Equal({True, True, True, False}, {Hidden, ShownAgain, F.IsDisposed, F.NotifyIcon1.Visible})
+        Assert.Equal({GetResstring("endAbfrage", MNAME)}, Texts)
     End Sub
 End Class

@@ -27,6 +27,8 @@ Friend Module Rig
     ''' it returns. Slot 1 is the stand-in with a SQL login.
     ''' </summary>
     Friend Function Fresh() As String
+        ' The windows of earlier tests leave pool threads waiting; new ones must not queue behind them.
+        Threading.ThreadPool.SetMinThreads(64, 64)
         If Env("MONO_REGISTRY_PATH") Is Nothing Then Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", NewDir())
         If Env("MONO_EVENTLOG_TYPE") Is Nothing Then Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & NewDir())
         Dim Info As New AssemblyAttributeInfo
@@ -141,9 +143,9 @@ Friend Module Rig
 
     ''' <summary>
     ''' Runs Action while the program's dialogs come up on this thread: each message box is
-    ''' answered with OK after its text is kept; every other window is given to OnForm, once.
+    ''' answered with Answer (OK) after its text is kept; every other window is given to OnForm, once.
     ''' </summary>
-    Friend Function WithDialogs(ByVal Action As Action, Optional ByVal OnForm As Action(Of Form) = Nothing) As List(Of String)
+    Friend Function WithDialogs(ByVal Action As Action, Optional ByVal OnForm As Action(Of Form) = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
         Dim Texts As New List(Of String)
         Dim Seen As New HashSet(Of Form)
         Dim Handler As EventHandler =
@@ -153,7 +155,7 @@ Friend Module Rig
                     Seen.Add(F)
                     If TypeOf F Is FormMsg Then
                         Texts.Add(DirectCast(F, FormMsg).M_Text)
-                        F.DialogResult = DialogResult.OK
+                        F.DialogResult = Answer
                     ElseIf OnForm IsNot Nothing Then
                         OnForm(F)
                     End If
