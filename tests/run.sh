@@ -4,6 +4,9 @@ set -eu
 cd "$(dirname "$0")/.."
 dotnet build Backend.sln -nologo -v q
 export MONO_IOMAP=all
+# No sound card here: ALSA's default device discards, else Mono spins a pool thread for good on each message box's sound.
+export ALSA_CONFIG_PATH=$(mktemp)
+printf 'pcm.!default { type null }\nctl.!default { type hw card 0 }\n' >"$ALSA_CONFIG_PATH"
 # The SQL Server stand-in (stubs/SqlServer) on a free port with a temp data folder; tests read SQLSTANDIN_*.
 # Its login is blank: SolneRel's stored user and password read back blank while their key is the hidden placeholder.
 export SQLSTANDIN_PORT=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
@@ -15,7 +18,7 @@ sqlstandin=$!
 # The real FTP, FTPS, SMTP and SFTP peers on 127.0.0.1; registry and event log in temp stores.
 . tests/peers.sh
 export MONO_REGISTRY_PATH=$(mktemp -d) MONO_EVENTLOG_TYPE=local:$(mktemp -d)
-trap 'kill $sqlstandin 2>/dev/null; peers_stop; rm -rf "$SQLSTANDIN_DATA" "$SQLSTANDIN_DATA.log" "$MONO_REGISTRY_PATH" "${MONO_EVENTLOG_TYPE#local:}"' EXIT
+trap 'kill $sqlstandin 2>/dev/null; peers_stop; rm -rf "$SQLSTANDIN_DATA" "$SQLSTANDIN_DATA.log" "$ALSA_CONFIG_PATH" "$MONO_REGISTRY_PATH" "${MONO_EVENTLOG_TYPE#local:}"' EXIT
 for i in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$SQLSTANDIN_PORT") 2>/dev/null && break; sleep 0.2; done
 # The runner runs from the VB tests' folder: it is the entry assembly, so that is the program's folder (TESTFTP.txt).
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/bin/VbTests/

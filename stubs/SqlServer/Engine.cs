@@ -125,6 +125,9 @@ namespace SqlStandIn
 
         // ---- databases and sessions ----
 
+        /// <summary>The database part of [db.][schema.]name, or the session's database.</summary>
+        static string DbOf(Session s, List<string> parts) => parts.Count >= 3 && parts[parts.Count - 3] != "" ? parts[parts.Count - 3] : s.Db;
+
         static bool InUseByOther(Session s, string db)
         {
             lock (Sessions) return Sessions.Any(o => o != s && o.Db.Equals(db, StringComparison.OrdinalIgnoreCase));
@@ -204,7 +207,7 @@ namespace SqlStandIn
                     p.ExpectPunct(")");
                 }
                 p.ExpectEnd();
-                var d = Enterable(s, parts.Count >= 3 && parts[parts.Count - 3] != "" ? parts[parts.Count - 3] : s.Db);
+                var d = Enterable(s, DbOf(s, parts));
                 var t = d.FindTable(parts.Count >= 2 ? parts[parts.Count - 2] : "", parts.Last());
                 if (t == null) throw new SqlError(1088, "Cannot find the object \"" + parts.Last() + "\" because it does not exist or you do not have permissions.");
                 var ix = iname.Equals("ALL", StringComparison.OrdinalIgnoreCase) ? t.Indexes : t.Indexes.Where(x => x.Name.Equals(iname, StringComparison.OrdinalIgnoreCase)).ToList();
@@ -239,7 +242,7 @@ namespace SqlStandIn
             if (p.Accept("TABLE"))
             {
                 var parts = p.MultiName();
-                var d = Enterable(s, parts.Count >= 3 && parts[parts.Count - 3] != "" ? parts[parts.Count - 3] : s.Db);
+                var d = Enterable(s, DbOf(s, parts));
                 var schema = parts.Count >= 2 && parts[parts.Count - 2] != "" ? parts[parts.Count - 2] : "dbo";
                 if (d.FindTable(schema, parts.Last()) != null) throw new SqlError(2714, "There is already an object named '" + parts.Last() + "' in the database.");
                 var t = new Table { Schema = schema, Name = parts.Last(), Cols = ColumnList(p) };
@@ -328,6 +331,14 @@ namespace SqlStandIn
 
         static long Pages(Database d) => 8 + d.Tables.Sum(t => 1 + t.Rows.Count / 20);
 
+        /// <summary>The messages of a BACKUP or RESTORE (what) of the database as backup set number position.</summary>
+        static void Processed(TokenWriter tw, Database d, int position, string what)
+        {
+            foreach (var f in d.Files)
+                tw.Message(4035, 1, 0, "Processed " + (f.Type == "D" ? Pages(d) : 2) + " pages for database '" + d.Name + "', file '" + f.LogicalName + "' on file " + position + ".");
+            tw.Message(3014, 1, 0, what + " successfully processed " + (Pages(d) + 2) + " pages in 0.010 seconds (1.000 MB/sec).");
+        }
+
         static void Backup(Session s, Parser p, TokenWriter tw)
         {
             try
@@ -390,9 +401,7 @@ namespace SqlStandIn
                         now.FullBackup = set.Guid;
                         Store.Save(now);
                     }
-                foreach (var f in d.Files)
-                    tw.Message(4035, 1, 0, "Processed " + (f.Type == "D" ? Pages(d) : 2) + " pages for database '" + d.Name + "', file '" + f.LogicalName + "' on file " + set.Position + ".");
-                tw.Message(3014, 1, 0, "BACKUP DATABASE " + (diff ? "WITH DIFFERENTIAL " : "") + "successfully processed " + (Pages(d) + 2) + " pages in 0.010 seconds (1.000 MB/sec).");
+                Processed(tw, d, set.Position, diff ? "BACKUP DATABASE WITH DIFFERENTIAL" : "BACKUP DATABASE");
                 tw.Done(-1, true);
             }
             catch (SqlError e) { if (e.Number != 102 && e.Number != 155) e.Abort = "BACKUP DATABASE"; throw; }
@@ -438,8 +447,7 @@ namespace SqlStandIn
                     var rs = new ResultSet();
                     if (header)
                     {
-                        foreach (var c in new[] { "BackupName:nvarchar", "BackupDescription:nvarchar", "BackupType:int", "ExpirationDate:datetime", "Compressed:int", "Position:int", "DeviceType:int", "UserName:nvarchar", "ServerName:nvarchar", "DatabaseName:nvarchar", "DatabaseCreationDate:datetime", "BackupSize:bigint", "BackupStartDate:datetime", "BackupFinishDate:datetime", "BackupSetGUID:uniqueidentifier", "DifferentialBaseGUID:uniqueidentifier", "IsCopyOnly:bit" })
-                            rs.Cols.Add(new Col(c.Split(':')[0], c.Split(':')[1]));
+                        rs.Cols = Cols("BackupName:nvarchar,BackupDescription:nvarchar,BackupType:int,ExpirationDate:datetime,Compressed:int,Position:int,DeviceType:int,UserName:nvarchar,ServerName:nvarchar,DatabaseName:nvarchar,DatabaseCreationDate:datetime,BackupSize:bigint,BackupStartDate:datetime,BackupFinishDate:datetime,BackupSetGUID:uniqueidentifier,DifferentialBaseGUID:uniqueidentifier,IsCopyOnly:bit");
                         foreach (var b in sets.Where(x => file == 0 || x.Position == file))
                             rs.Rows.Add(new object[] { null, null, b.Type, null, 0, b.Position, b.Device, b.User, b.Server, b.Db.Name, b.Db.Created, Pages(b.Db) * 8192, b.Start, b.Finish,
                                 new Guid(b.Guid), b.Base == "" ? (object)null : new Guid(b.Base), false });
@@ -447,8 +455,7 @@ namespace SqlStandIn
                     else
                     {
                         var b = Pick(sets, file == 0 ? 1 : file, target);
-                        foreach (var c in new[] { "LogicalName:nvarchar", "PhysicalName:nvarchar", "Type:nvarchar", "FileGroupName:nvarchar", "Size:bigint", "MaxSize:bigint", "FileId:bigint" })
-                            rs.Cols.Add(new Col(c.Split(':')[0], c.Split(':')[1]));
+                        rs.Cols = Cols("LogicalName:nvarchar,PhysicalName:nvarchar,Type:nvarchar,FileGroupName:nvarchar,Size:bigint,MaxSize:bigint,FileId:bigint");
                         int id = 1;
                         foreach (var f in b.Db.Files)
                             rs.Rows.Add(new object[] { f.LogicalName, f.PhysicalName, f.Type, f.Type == "D" ? "PRIMARY" : null, (f.Type == "D" ? Pages(b.Db) : 2) * 8192, 35184372080640L, (long)id++ });
@@ -500,9 +507,8 @@ namespace SqlStandIn
                 lock (Lock)
                 {
                     var existing = Store.Find(name);
-                    lock (Sessions)
-                        if (Sessions.Any(o => o.Db.Equals(name, StringComparison.OrdinalIgnoreCase)))
-                            throw new SqlError(3101, "Exclusive access could not be obtained because the database is in use.");
+                    if (InUseByOther(null, name))
+                        throw new SqlError(3101, "Exclusive access could not be obtained because the database is in use.");
                     bool full = set.Type == 1;
                     if (!full)
                     {
@@ -527,9 +533,7 @@ namespace SqlStandIn
                     nd.FullBackup = full ? set.Guid : set.Base;
                     Store.Save(nd);
                 }
-                foreach (var f in nd.Files)
-                    tw.Message(4035, 1, 0, "Processed " + (f.Type == "D" ? Pages(nd) : 2) + " pages for database '" + nd.Name + "', file '" + f.LogicalName + "' on file " + set.Position + ".");
-                tw.Message(3014, 1, 0, "RESTORE DATABASE successfully processed " + (Pages(nd) + 2) + " pages in 0.010 seconds (1.000 MB/sec).");
+                Processed(tw, nd, set.Position, "RESTORE DATABASE");
                 tw.Done(-1, true);
             }
             catch (SqlError e) { if (e.Number != 102 && e.Number != 155) e.Abort = what; throw; }
@@ -571,9 +575,7 @@ namespace SqlStandIn
                 if (Regex.IsMatch(text, @"SET\s+NOCOUNT\s+ON", I)) s.NoCount = true;
                 double lo = double.Parse(min.Groups[1].Value, CultureInfo.InvariantCulture), hi = double.Parse(max.Groups[1].Value, CultureInfo.InvariantCulture);
                 var d = Enterable(s, s.Db);
-                var rs = new ResultSet();
-                foreach (var c in new[] { "icomm:nvarchar", "iname:nvarchar", "itab:nvarchar", "itodo:nvarchar", "ifrag:float" })
-                    rs.Cols.Add(new Col(c.Split(':')[0], c.Split(':')[1]));
+                var rs = new ResultSet { Cols = Cols("icomm:nvarchar,iname:nvarchar,itab:nvarchar,itodo:nvarchar,ifrag:float") };
                 Func<string, string> q = n => "[" + n.Replace("]", "]]") + "]";
                 foreach (var t in d.Tables)
                     foreach (var x in t.Indexes.Where(x => x.Fragmentation >= lo))
@@ -614,6 +616,9 @@ namespace SqlStandIn
             p.ExpectPunct(")");
             return cols;
         }
+
+        /// <summary>Columns from "name:type,name:type,...".</summary>
+        static List<Col> Cols(string spec) => spec.Split(',').Select(c => new Col(c.Split(':')[0], c.Split(':')[1])).ToList();
 
         static object NoColumn(string c) { throw new SqlError(128, "The name \"" + c + "\" is not permitted in this context. Valid expressions are constants, constant expressions, and (in some contexts) variables. Column names are not permitted."); }
 
@@ -658,26 +663,25 @@ namespace SqlStandIn
         static Table Resolve(Session s, List<string> parts, out Database owner)
         {
             string last = parts.Last().ToLowerInvariant(), schema = parts.Count >= 2 ? parts[parts.Count - 2].ToLowerInvariant() : "";
-            string db = parts.Count >= 3 && parts[parts.Count - 3] != "" ? parts[parts.Count - 3] : s.Db;
+            string db = DbOf(s, parts);
             owner = null;
             var t = new Table { Name = parts.Last(), Schema = schema };
-            Action<string> cols = spec => t.Cols = spec.Split(',').Select(c => new Col(c.Split(':')[0], c.Split(':')[1])).ToList();
             if (last == "sysdatabases" && (schema == "" || schema == "dbo" || schema == "sys"))
             {
-                cols("name:nvarchar,dbid:int,sid:nvarchar,mode:int,status:int,crdate:datetime,filename:nvarchar");
+                t.Cols = Cols("name:nvarchar,dbid:int,sid:nvarchar,mode:int,status:int,crdate:datetime,filename:nvarchar");
                 foreach (var d in Store.All())
                     t.Rows.Add(new object[] { d.Name, d.Id, null, 0, d.State == "RESTORING" ? 32 : 0, d.Created, d.Files.FirstOrDefault(f => f.Type == "D")?.PhysicalName });
                 return t;
             }
             if (schema == "sys" && last == "databases")
             {
-                cols("name:nvarchar,database_id:int,create_date:datetime,user_access_desc:nvarchar,state_desc:nvarchar,owner:nvarchar");
+                t.Cols = Cols("name:nvarchar,database_id:int,create_date:datetime,user_access_desc:nvarchar,state_desc:nvarchar,owner:nvarchar");
                 foreach (var d in Store.All()) t.Rows.Add(new object[] { d.Name, d.Id, d.Created, d.Access, d.State, d.Owner });
                 return t;
             }
             if (schema == "sys" && (last == "master_files" || last == "database_files"))
             {
-                cols("database_id:int,file_id:int,type_desc:nvarchar,name:nvarchar,physical_name:nvarchar");
+                t.Cols = Cols("database_id:int,file_id:int,type_desc:nvarchar,name:nvarchar,physical_name:nvarchar");
                 foreach (var d in Store.All().Where(x => last == "master_files" || x.Name.Equals(db, StringComparison.OrdinalIgnoreCase)))
                 {
                     int id = 1;

@@ -38,28 +38,15 @@ namespace SqlStandIn
                 if (c == '-' && i + 1 < s.Length && s[i + 1] == '-') { while (i < s.Length && s[i] != '\n') i++; continue; }
                 if (c == '[' || c == '"')
                 {
-                    char close = c == '[' ? ']' : '"';
-                    var sb = new StringBuilder(); i++;
-                    while (true)
-                    {
-                        if (i >= s.Length) throw new SqlError(105, "Unclosed quotation mark after the character string '" + sb + "'.", 15);
-                        if (s[i] == close) { if (i + 1 < s.Length && s[i + 1] == close) { sb.Append(close); i += 2; continue; } i++; break; }
-                        sb.Append(s[i++]);
-                    }
-                    l.Add(new Token { Kind = Tk.Name, Text = sb.ToString() });
+                    i++;
+                    l.Add(new Token { Kind = Tk.Name, Text = Quoted(s, ref i, c == '[' ? ']' : '"') });
                     continue;
                 }
                 if (c == '\'' || ((c == 'N' || c == 'n') && i + 1 < s.Length && s[i + 1] == '\''))
                 {
                     if (c != '\'') i++;
-                    var sb = new StringBuilder(); i++;
-                    while (true)
-                    {
-                        if (i >= s.Length) throw new SqlError(105, "Unclosed quotation mark after the character string '" + sb + "'.", 15);
-                        if (s[i] == '\'') { if (i + 1 < s.Length && s[i + 1] == '\'') { sb.Append('\''); i += 2; continue; } i++; break; }
-                        sb.Append(s[i++]);
-                    }
-                    l.Add(new Token { Kind = Tk.Str, Text = sb.ToString() });
+                    i++;
+                    l.Add(new Token { Kind = Tk.Str, Text = Quoted(s, ref i, '\'') });
                     continue;
                 }
                 if (char.IsDigit(c) || (c == '.' && i + 1 < s.Length && char.IsDigit(s[i + 1])))
@@ -85,6 +72,18 @@ namespace SqlStandIn
             }
             l.Add(new Token { Kind = Tk.End, Text = "" });
             return l;
+        }
+
+        /// <summary>The text from i (past the opening quote) to the closing one, a doubled close standing for itself; i ends past it.</summary>
+        static string Quoted(string s, ref int i, char close)
+        {
+            var sb = new StringBuilder();
+            while (true)
+            {
+                if (i >= s.Length) throw new SqlError(105, "Unclosed quotation mark after the character string '" + sb + "'.", 15);
+                if (s[i] == close) { if (i + 1 < s.Length && s[i + 1] == close) { sb.Append(close); i += 2; continue; } i++; return sb.ToString(); }
+                sb.Append(s[i++]);
+            }
         }
 
         /// <summary>Splits a batch into statements at line ends and semicolons outside quotes (one statement per line).</summary>

@@ -194,7 +194,6 @@ namespace SqlStandIn
         {
             Directory.CreateDirectory(Dir);
             var names = new[] { "master", "tempdb", "model", "msdb" };
-            var logs = new[] { "mastlog", "templog", "modellog", "MSDBLog" };
             var datas = new[] { "master", "tempdb", "model", "MSDBData" };
             var logical = new[] { "master", "tempdev", "modeldev", "MSDBData" };
             var logicalLog = new[] { "mastlog", "templog", "modellog", "MSDBLog" };
@@ -203,7 +202,7 @@ namespace SqlStandIn
                 if (Find(names[i]) != null) continue;
                 var d = new Database { Name = names[i], Id = i + 1 };
                 d.Files.Add(new DbFile { Type = "D", LogicalName = logical[i], PhysicalName = Path.Combine(Dir, datas[i] + ".mdf") });
-                d.Files.Add(new DbFile { Type = "L", LogicalName = logicalLog[i], PhysicalName = Path.Combine(Dir, logs[i] + ".ldf") });
+                d.Files.Add(new DbFile { Type = "L", LogicalName = logicalLog[i], PhysicalName = Path.Combine(Dir, logicalLog[i] + ".ldf") });
                 Save(d);
             }
         }

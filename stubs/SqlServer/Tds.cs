@@ -84,7 +84,6 @@ namespace SqlStandIn
         public TokenWriter() { w = new BinaryWriter(Ms, Encoding.Unicode); }
 
         void BVarChar(string v) { v = v ?? ""; w.Write((byte)v.Length); w.Write(Encoding.Unicode.GetBytes(v)); }
-        void UsVarChar(string v) { v = v ?? ""; w.Write((ushort)v.Length); w.Write(Encoding.Unicode.GetBytes(v)); }
         static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
 
         public void EnvChange(byte type, string newValue, string oldValue)
@@ -292,14 +291,7 @@ namespace SqlStandIn
                     {
                         int max = r.ReadUInt16(); r.ReadBytes(5);
                         var enc = t == 0xE7 || t == 0xEF ? Encoding.Unicode : Encoding.GetEncoding(1252);
-                        if (max == 0xFFFF)
-                        {
-                            ulong total = r.ReadUInt64();
-                            if (total == ulong.MaxValue) return null;
-                            var ms = new MemoryStream();
-                            for (int n; (n = r.ReadInt32()) != 0;) { var c = r.ReadBytes(n); ms.Write(c, 0, c.Length); }
-                            return enc.GetString(ms.ToArray());
-                        }
+                        if (max == 0xFFFF) { var b = Plp(r); return b == null ? null : enc.GetString(b); }
                         int len = r.ReadUInt16();
                         return len == 0xFFFF ? null : enc.GetString(r.ReadBytes(len));
                     }
@@ -322,20 +314,22 @@ namespace SqlStandIn
                 case 0xA5: case 0xAD:
                     {
                         int max = r.ReadUInt16();
-                        if (max == 0xFFFF)
-                        {
-                            ulong total = r.ReadUInt64();
-                            if (total == ulong.MaxValue) return null;
-                            var ms = new MemoryStream();
-                            for (int n; (n = r.ReadInt32()) != 0;) { var c = r.ReadBytes(n); ms.Write(c, 0, c.Length); }
-                            return ms.ToArray();
-                        }
+                        if (max == 0xFFFF) return Plp(r);
                         int len = r.ReadUInt16();
                         return len == 0xFFFF ? null : r.ReadBytes(len);
                     }
                 default:
                     throw new NotSupportedException("parameter type 0x" + t.ToString("X2") + " is not supported by the stand-in");
             }
+        }
+
+        /// <summary>A (max) value sent in chunks; null for NULL.</summary>
+        static byte[] Plp(BinaryReader r)
+        {
+            if (r.ReadUInt64() == ulong.MaxValue) return null;
+            var ms = new MemoryStream();
+            for (int n; (n = r.ReadInt32()) != 0;) { var c = r.ReadBytes(n); ms.Write(c, 0, c.Length); }
+            return ms.ToArray();
         }
     }
 }

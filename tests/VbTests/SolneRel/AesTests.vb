@@ -2,7 +2,6 @@ Imports System.Reflection
 Imports System.Security.Cryptography
 Imports System.Text
 Imports Microsoft.Win32
-Imports SolneRel
 
 Public Class AesTests
     Implements IDisposable
@@ -60,9 +59,17 @@ Public Class AesTests
         Assert.False(IO.File.Exists(file))
         Dim encrypted As Byte() = IO.File.ReadAllBytes(target)
 
-        Assert.ThrowsAny(Of CryptographicException)(Sub() DecryptFile(target, 1))
-        Assert.Equal(encrypted, IO.File.ReadAllBytes(target))
+        ' Another slot's key nearly always fails on the padding and leaves the file as it was; when
+        ' the padding happens to fit, the result is still not the original.
+        Dim Refused As Boolean = False
+        Try
+            DecryptFile(target, 1)
+        Catch ex As CryptographicException
+            Refused = True
+        End Try
+        If Refused Then Assert.Equal(encrypted, IO.File.ReadAllBytes(target)) Else Assert.NotEqual(Original, IO.File.ReadAllBytes(target))
         Assert.Equal({target}, Directory.GetFiles(Dir))
+        IO.File.WriteAllBytes(target, encrypted)
 
         DecryptFile(target, 2)
         Assert.Equal(Original, IO.File.ReadAllBytes(target))

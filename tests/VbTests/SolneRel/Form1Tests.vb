@@ -3,7 +3,6 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Microsoft.Win32.TaskScheduler
-Imports SolneRel
 
 ''' <summary>
 ''' The main window: its settings saved and loaded again, the mail check, back up now and the

@@ -1,6 +1,5 @@
 Imports System.Collections.ObjectModel
 Imports System.Windows.Forms
-Imports SolneRel
 
 ''' <summary>
 ''' The .gsb file commands of FILECOMMAND (open, openother, change, showinfo, decrypt) on files the
@@ -60,7 +59,7 @@ Public Class GsbFileTests
 
         Dim Bak As String = Path.ChangeExtension(Full, ".bak")
         Dim Copy As String = "c" & Db
-        Sql("RESTORE DATABASE [" & Copy & "] FROM DISK = N'" & Bak & "' WITH MOVE '" & Db & "' TO N'" & Path.Combine(Work, Copy & ".mdf") & "', MOVE '" & Db & "_log' TO N'" & Path.Combine(Work, Copy & ".ldf") & "'")
+        Sql("RESTORE DATABASE [" & Copy & "] FROM DISK = @p0 WITH MOVE @p1 TO @p2, MOVE @p3 TO @p4", Bak, Db, Path.Combine(Work, Copy & ".mdf"), Db & "_log", Path.Combine(Work, Copy & ".ldf"))
         Assert.Equal("1,2", Rows(Copy))
     End Sub
 

@@ -1,6 +1,5 @@
 Imports System.Configuration.Install
 Imports Microsoft.Win32
-Imports SolneRel
 
 Public Class InstallerShortcutTests
     Private Const ShellFolders As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders"

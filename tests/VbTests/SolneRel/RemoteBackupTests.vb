@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Net.Sockets
-Imports SolneRel
 
 ''' <summary>
 ''' A server slot marked remote: M_RemoteBackup's listener and dbo.IMPLEMENTVDI on the SQL Server

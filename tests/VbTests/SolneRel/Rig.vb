@@ -1,7 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports Microsoft.Win32
-Imports SolneRel
 
 ''' <summary>
 ''' Set-up shared by the SolneRel tests: registry and event log in temp stores (Mono reads
@@ -27,8 +26,6 @@ Friend Module Rig
     ''' it returns. Slot 1 is the stand-in with a SQL login.
     ''' </summary>
     Friend Function Fresh() As String
-        ' The windows of earlier tests leave pool threads waiting; new ones must not queue behind them.
-        Threading.ThreadPool.SetMinThreads(64, 64)
         If Env("MONO_REGISTRY_PATH") Is Nothing Then Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", NewDir())
         If Env("MONO_EVENTLOG_TYPE") Is Nothing Then Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & NewDir())
         Dim Info As New AssemblyAttributeInfo
@@ -109,11 +106,17 @@ Friend Module Rig
         Return CStr(RegNet.REG_GetValue(RegNet.RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "ERRMSG", "STATE", "", False))
     End Function
 
-    ''' <summary>Runs batches on the stand-in.</summary>
-    Friend Function Sql(ByVal Text As String) As Object
-        Using C As New SqlConnection("Data Source=" & Server & ";User ID=" & Env("SQLSTANDIN_USER") & ";Password=" & Env("SQLSTANDIN_PASSWORD"))
+    Private ReadOnly Login As String = "Data Source=" & Server & ";User ID=" & Env("SQLSTANDIN_USER") & ";Password=" & Env("SQLSTANDIN_PASSWORD")
+
+    ''' <summary>Runs batches on the stand-in; Values are its parameters @p0, @p1, ...</summary>
+    Friend Function Sql(ByVal Text As String, ByVal ParamArray Values() As Object) As Object
+        Using C As New SqlConnection(Login)
             C.Open()
-            Return New SqlCommand(Text, C).ExecuteScalar()
+            Dim Cmd As New SqlCommand(Text, C)
+            For i As Integer = 0 To Values.Length - 1
+                Cmd.Parameters.AddWithValue("@p" & i, Values(i))
+            Next
+            Return Cmd.ExecuteScalar()
         End Using
     End Function
 
@@ -123,14 +126,14 @@ Friend Module Rig
         Sql("CREATE DATABASE [" & Name & "]")
         Sql("CREATE TABLE [" & Name & "].dbo.T (v int)")
         For Each V As Integer In Values
-            Sql("INSERT INTO [" & Name & "].dbo.T VALUES (" & V & ")")
+            Sql("INSERT INTO [" & Name & "].dbo.T VALUES (@p0)", V)
         Next
         Return Name
     End Function
 
     Friend Function Rows(ByVal Db As String) As String
         Dim Values As New List(Of String)
-        Using C As New SqlConnection("Data Source=" & Server & ";User ID=" & Env("SQLSTANDIN_USER") & ";Password=" & Env("SQLSTANDIN_PASSWORD"))
+        Using C As New SqlConnection(Login)
             C.Open()
             Using R As SqlDataReader = New SqlCommand("SELECT v FROM [" & Db & "].dbo.T ORDER BY v", C).ExecuteReader()
                 While R.Read()

@@ -1,5 +1,3 @@
-Imports SolneRel
-
 ''' <summary>
 ''' The scheduled runs "full", "diff" and "wartung" (M_Backup_Dienst.ScheduledFunctions) against the
 ''' SQL Server stand-in and the peers of tests/peers.sh.
