@@ -30,23 +30,24 @@ Public Class CustomTreeView
     End Sub
 
     ''' <summary>
-    ''' Each entry is a backslash-separated path, for example "C:\Data\a.txt". The first segment is
-    ''' matched against top-level node text with and without a trailing backslash, so "C:" also
-    ''' finds "C:\". Entries whose root is not found are skipped.
+    ''' Each entry is a path split on the system's directory separator, for example "C:\Data\a.txt".
+    ''' The first segment is matched against top-level node text with and without a trailing
+    ''' separator, so "C:" also finds "C:\", and "" finds "/". Entries whose root is not found are
+    ''' skipped.
     ''' </summary>
     Public Sub MarkiereAlleNodes(PATHARR() As String)
         If PATHARR Is Nothing Then Exit Sub
         For Each s As String In PATHARR
-            Dim actpath As String = s.Split("\")(0)
+            Dim actpath As String = s.Split(IO.Path.DirectorySeparatorChar)(0)
             Dim znode As TreeNode = Nothing
             znode = FindNode(actpath, Me.Nodes)
             If znode Is Nothing Then
-                znode = FindNode(actpath + "\", Me.Nodes)
+                znode = FindNode(actpath + IO.Path.DirectorySeparatorChar, Me.Nodes)
             End If
             If znode IsNot Nothing Then
-                ' A single segment, or any empty segment (as in "C:\", which splits into "C:" and
-                ' ""), checks the root node and all loaded nodes below it.
-                If s.Split("\").GetUpperBound(0) = 0 Or s.Split("\").Contains("") = True Then
+                ' A single segment, or any empty segment after the root (as in "C:\", which splits
+                ' into "C:" and ""), checks the root node and all loaded nodes below it.
+                If s.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0) = 0 Or s.Split(IO.Path.DirectorySeparatorChar).Skip(1).Contains("") = True Then
                     Dim CustSt As New CustomNodeState()
                     CustSt.Ccheckstate = CheckState.Checked
                     CustSt.AbsolutPath = CType(znode.Tag, CustomNodeState).AbsolutPath
@@ -66,8 +67,8 @@ Public Class CustomTreeView
 
                     ' ns holds the segments after the root. For "C:\Data\a.txt" the upper bound is
                     ' 2, so ns gets "Data" and "a.txt".
-                    Dim ns(s.Split("\").GetUpperBound(0) - 1) As String
-                    Array.ConstrainedCopy(s.Split("\"), 1, ns, 0, (s.Split("\").GetUpperBound(0)))
+                    Dim ns(s.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0) - 1) As String
+                    Array.ConstrainedCopy(s.Split(IO.Path.DirectorySeparatorChar), 1, ns, 0, (s.Split(IO.Path.DirectorySeparatorChar).GetUpperBound(0)))
 
                     ' The folder is loaded first so that its placeholder is replaced by real
                     ' children that FindNode can match.
@@ -143,14 +144,14 @@ Public Class CustomTreeView
 
     End Function
     ''' <summary>
-    ''' The path comes from FullPath, which joins the node texts, so a top-level node's text must
-    ''' form a valid root. Each subfolder gets a blank placeholder child so it shows as expandable
-    ''' and is loaded on demand.
+    ''' The path comes from the node's AbsolutPath: the drive name, then each folder's full name
+    ''' with the system's directory separator. Each subfolder gets a blank placeholder child so it
+    ''' shows as expandable and is loaded on demand.
     ''' </summary>
     Private Sub FillTreeNode(ByVal dNode As TreeNode)
         Try
 
-            Dim di As New System.IO.DirectoryInfo(dNode.FullPath)
+            Dim di As New System.IO.DirectoryInfo(CType(dNode.Tag, CustomNodeState).AbsolutPath)
             If Not ((di.Attributes And IO.FileAttributes.Directory) <> 0) Then Exit Sub
 
 

@@ -56,8 +56,8 @@ Public Class FormPATHS
         Dim cNode As TreeNode
 
         Try
-            ' Built from the node texts joined by the tree's path separator, not from AbsolutPath.
-            obj = New IO.DirectoryInfo(dNode.FullPath)
+            ' AbsolutPath holds the path with the system's directory separator.
+            obj = New IO.DirectoryInfo(CType(dNode.Tag, CustomTreeView.CustomNodeState).AbsolutPath)
             If (obj.Attributes And IO.FileAttributes.Directory) = 0 Then
                 Return
             Else

@@ -150,7 +150,7 @@ namespace SqlStandIn
                 catch (Exception e) { Console.Error.WriteLine("skipping " + f + ": " + e.Message); continue; }
                 if (d != null) l.Add(d);
             }
-            foreach (var d in l.Where(x => x.Id == 0)) { d.Id = l.Max(x => x.Id) + 1; WriteFile(d); } // a hand-written file gets its id once
+            foreach (var d in l.Where(x => x.Id == 0)) { d.Id = Math.Max(4, l.Max(x => x.Id)) + 1; WriteFile(d); } // a hand-written file gets its id once, above the system databases
             return l.OrderBy(d => d.Id).ToList();
         }
 

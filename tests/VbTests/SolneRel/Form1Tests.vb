@@ -252,4 +252,26 @@ Public Class Form1Tests
         Assert.Equal({True, True, True, False}, {Hidden, ShownAgain, F.IsDisposed, F.NotifyIcon1.Visible})
         Assert.Equal({GetResstring("endAbfrage", MNAME)}, Texts)
     End Sub
+
+    <Fact>
+    Public Sub ExtraPathsDialogTicksASavedFolderAndKeepsItOnOk()
+        Fresh()
+        Dim B As String = Path.Combine(NewDir(), "a", "b")
+        Directory.CreateDirectory(Path.Combine(B, "c"))
+        Dim F As New FormPATHS
+        F.ZPATHSTMP = {B}
+        F.Show()
+        Application.DoEvents()
+
+        Dim Node As TreeNode = F.KTV.Nodes.Cast(Of TreeNode).First(Function(N) N.Text = Path.GetPathRoot(B))
+        For Each Part As String In B.Split(Path.DirectorySeparatorChar).Skip(1)
+            Node = Node.Nodes.Cast(Of TreeNode).First(Function(N) N.Text = Part)
+        Next
+        Dim Ticked As CheckState = CType(Node.Tag, CustomTreeView.CustomNodeState).Ccheckstate
+        F.OK_Button.PerformClick()
+
+        Assert.Equal(CheckState.Checked, Ticked)
+        Assert.Equal({B}, F.ZPATHSTMP)
+        F.Dispose()
+    End Sub
 End Class
