@@ -514,29 +514,20 @@ Partial Public Class Form1
     ''' uploads TESTFTP.txt into the FTP folder and deletes it again.
     ''' </summary>
     Private Sub B_FTPTestWrite_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles B_FTPTestWrite.Click
-        Dim template As String = LabelFTP.Text.Trim() + If(LabelFTP.Text.Trim().EndsWith("/"), "", "/") + "DBSAVEtest.txt"
-        Dim Quelle As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "TESTFTP.txt")
+        Dim C As DB_CONN_STRUCTURE
+        C.FTP_SERVER = TB_FTPServer.Text.Trim
+        C.FTP_USER = TB_FTPName.Text.Trim
+        C.FTP_PW = TB_FTPPW.Text.Trim
+        C.FTP_DIR = LabelFTP.Text.Trim
+        C.FTP_MODE = IIf(RBFTP3.Checked, 2, IIf(RBFTP2.Checked, 1, 0))
         Cursor = Cursors.WaitCursor
-        Try
-            If RBFTP3.Checked Then
-                Dim CS As New SFTP_Class(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim)
-                CS.Connect()
-                If CS.FileExist(template) Then CS.FileDelete(template)
-                CS.Put(Quelle, template)
-                If CS.FileExist(template) Then CS.FileDelete(template)
-                CS.Close()
-            Else
-                Dim F As New ftpclient(TB_FTPServer.Text.Trim, TB_FTPName.Text.Trim, TB_FTPPW.Text.Trim, RBFTP2.Checked)
-                If F.FtpFileExists(template) Then F.FtpDelete(template)
-                If F.upload(Quelle, template) <> "" Then Throw New Exception
-                If F.FtpFileExists(template) Then F.FtpDelete(template)
-            End If
-            Cursor = Cursors.Default
-            MyMessagebox.Show(GetResstring("Test_ftp_write_true", TB_FTPServer.Text.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
-        Catch ex As Exception
-            Cursor = Cursors.Default
-            MyMessagebox.Show(GetResstring("Test_ftp_write_false", TB_FTPServer.Text.Trim), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-        End Try
+        Dim OK As Boolean = IS_FTP_WRITE_Dienst(C)
+        Cursor = Cursors.Default
+        If OK Then
+            MyMessagebox.Show(GetResstring("Test_ftp_write_true", C.FTP_SERVER), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+        Else
+            MyMessagebox.Show(GetResstring("Test_ftp_write_false", C.FTP_SERVER), PNAME, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        End If
     End Sub
 
 End Class

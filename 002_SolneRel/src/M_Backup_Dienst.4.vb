@@ -109,7 +109,7 @@ Partial Module M_Backup_Dienst
                 ' In "both" mode the FTP target is tested once per run. If the write test fails,
                 ' the whole run falls back to local files for all four servers. A warning then
                 ' goes to the event log with RB_EE 1 or 2 and by mail with RB_EM 1 or 2.
-                If IS_FTP_WRITE_Dienst() Then
+                If IS_FTP_WRITE_Dienst(M_Dbfunction.DB_CONN) Then
                     _BACKUPMODE = "ftp"
                 Else
                     _BACKUPMODE = "file"
