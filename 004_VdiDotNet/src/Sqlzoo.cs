@@ -144,9 +144,18 @@ cmd.CommandType = global::System.Data.CommandType.Text;
 cmd.CommandTimeout = 0;
 // Listeners hear of the command before Open, even if opening or running it then fails.
 raise_CommandIssued(this, new VdiDotNet.CommandIssuedEventArgs(data.ToString()));
-// Open throws if the connection is already open.
+// The connection is closed and the handler taken off again at the end, so the engine can run its next command.
+try
+{
 SqlCon.Open();
 cmd.ExecuteNonQuery();
+}
+finally
+{
+cmd.Dispose();
+SqlCon.Close();
+SqlCon.InfoMessage -= new SqlInfoMessageEventHandler(SqlServerConnection_InfoMessage);
+}
 }
 // Runs the command (its {0} becomes the device name) on the virtual device set VDINAME and serves the device's
 // commands from and to the stream until the command ends; an SQL error reaches the caller as SqlException.
