@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Data.SqlClient;
 using System.IO;
 using VdiDotNet;
@@ -43,5 +44,21 @@ public class VdiEngineTests
         string db = StandIn.NewDatabase();
 
         Assert.Throws<SqlException>(() => Engine().ExecuteCommand("RESTORE DATABASE [" + db + "] FROM VIRTUAL_DEVICE=N'{0}'", new MemoryStream(new byte[100000])));
+    }
+
+    [Fact]
+    public void OneEngineRunsOneCommandAfterAnother()
+    {
+        string db = StandIn.NewDatabase();
+        VdiEngine engine = Engine();
+        var messages = new List<string>();
+        engine.InfoMessageReceived += (s, e) => messages.Add(e.Message);
+        engine.ExecuteCommand("BACKUP DATABASE [" + db + "] TO VIRTUAL_DEVICE=N'{0}'", new MemoryStream());
+        int first = messages.Count;
+
+        engine.ExecuteCommand("BACKUP DATABASE [" + db + "] TO VIRTUAL_DEVICE=N'{0}'", new MemoryStream());
+
+        Assert.Equal(ConnectionState.Closed, engine.CON.State);
+        Assert.Equal(2 * first, messages.Count);
     }
 }
