@@ -106,9 +106,8 @@ public string VDINAME
 public event EventHandler<InfoMessageEventArgs> InfoMessageReceived;
 protected void raise_InfoMessageReceived(object value0, InfoMessageEventArgs value1)
 {
-EventHandler<InfoMessageEventArgs> evt = null;
 // The local copy keeps a listener that unsubscribes after the null check from causing a null call.
-evt = InfoMessageReceived;
+EventHandler<InfoMessageEventArgs> evt = InfoMessageReceived;
 if (evt != null)
 	evt(value0, value1);
 }
@@ -118,8 +117,7 @@ if (evt != null)
 public event EventHandler<CommandIssuedEventArgs> CommandIssued;
 protected void raise_CommandIssued(object value0, CommandIssuedEventArgs value1)
 {
-EventHandler<CommandIssuedEventArgs> evt = null;
-evt = CommandIssued;
+EventHandler<CommandIssuedEventArgs> evt = CommandIssued;
 if (evt != null)
 	evt(value0, value1);
 }
@@ -127,18 +125,13 @@ if (evt != null)
 
 private void SqlServerConnection_InfoMessage(object sender, SqlInfoMessageEventArgs e)
 {
-InfoMessageEventArgs data = null;
-data = new InfoMessageEventArgs(e.Message);
-raise_InfoMessageReceived(this, data);
+raise_InfoMessageReceived(this, new InfoMessageEventArgs(e.Message));
 }
 private void ThreadFunc(object data)
 {
-SqlCommand cmd;
-cmd = null;
-SqlConnection SqlCon = null;
-SqlCon = _CON;
+SqlConnection SqlCon = _CON;
 SqlCon.InfoMessage += new SqlInfoMessageEventHandler(SqlServerConnection_InfoMessage);
-cmd = new SqlCommand(data.ToString(), SqlCon);
+SqlCommand cmd = new SqlCommand(data.ToString(), SqlCon);
 cmd.CommandType = global::System.Data.CommandType.Text;
 // Zero removes the time limit, so a long backup or restore is never cut off by the client.
 cmd.CommandTimeout = 0;
