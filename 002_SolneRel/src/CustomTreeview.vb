@@ -378,7 +378,7 @@ Public Class CustomTreeView
         ' Draws a vertical guide in an ancestor column when loopNode has a next sibling, so that
         ' branch continues past this row.
         For i As Integer = level - 1 To 0 Step -1
-            If (i > 0) Then
+            If (loopNode.Parent IsNot Nothing) Then
                 loopNode = loopNode.Parent
             End If
             Dim xposLine As Integer = e.Node.TreeView.Margin.Left + 5 + e.Node.TreeView.Indent * i
@@ -447,6 +447,10 @@ Public Class CustomTreeView
             e.Graphics.FillRectangle(SystemBrushes.Window, tr)
             TextRenderer.DrawText(e.Graphics, e.Node.Text, font, tr, foreColor, TextFormatFlags.Default)
         End If
+
+        whiteDotedPen.Dispose()
+        sb.Dispose()
+        st.Dispose()
 
     End Sub
 
