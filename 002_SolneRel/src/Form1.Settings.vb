@@ -164,6 +164,7 @@ Partial Public Class Form1
             If RBFTP1.Checked Then REG_SetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "DBOPTIONEN", "FTP_SSL", "0", False)
             If RBFTP2.Checked Then REG_SetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "DBOPTIONEN", "FTP_SSL", "1", False)
             If RBFTP3.Checked Then REG_SetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "DBOPTIONEN", "FTP_SSL", "2", False)
+            REG_SetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "DBOPTIONEN", "FTP_PORT", UD_FTPPORT.Value.ToString.Trim, False)
             REG_SetValue(RegLoc.HKEY_LOCAL_MACHINE, Keyfirst & "DBOPTIONEN", "FTP_RESPONSETIMEOUT", UD_FTPRESPONSETIMEOUT.Value.ToString.Trim, False)
         End If
 
