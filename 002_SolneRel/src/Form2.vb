@@ -117,6 +117,7 @@ Public Class Form2
 
     Private Sub Form2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim servbutton As Integer = -1
+        Dim gsfile As String = ""
         Try
             Me.Text = PNAME.Trim & GetResstring("form2_name")
             SetLanguage(Me)
@@ -124,7 +125,7 @@ Public Class Form2
             ' Unpacking works on a copy with a fresh GUID name, so the chosen file itself is not
             ' altered. File.Copy fails when the target exists, and the fresh name avoids a clash
             ' with an earlier copy.
-            Dim gsfile As String = IO.Path.Combine(Z_ServerDirSource, Guid.NewGuid.ToString & ".tmp")
+            gsfile = IO.Path.Combine(Z_ServerDirSource, Guid.NewGuid.ToString & ".tmp")
 
 
             StatusBar1.Text = GetResstring("Ready")
@@ -369,6 +370,11 @@ Public Class Form2
             FillCombo = False
         Catch ex As Exception
             FillCombo = False
+        Finally
+            Try
+                If gsfile <> "" AndAlso IO.File.Exists(gsfile) Then IO.File.Delete(gsfile)
+            Catch
+            End Try
         End Try
     End Sub
 
@@ -943,6 +949,17 @@ nexterror:
             StatusBar1.Text = GetResstring("RESTORE_FALSE", New String() {CStr(ComboBox1.Text).Trim})
             MyMessagebox.Show(GetResstring("RESTORE_FALSE", New String() {CStr(ComboBox1.Text).Trim}) & vbNewLine & vbNewLine & Err.Description, PNAME, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             If Not SqlC Is Nothing Then SqlC = Nothing
+            Try
+                If Not SFTP Is Nothing Then
+                    If SFTP.Connected Then SFTP.Close()
+                    SFTP = Nothing
+                End If
+            Catch
+            End Try
+            Try
+                If Not ssqlconn Is Nothing Then ssqlconn.Close()
+            Catch
+            End Try
             If Not ssqlconn Is Nothing Then ssqlconn = Nothing
         End Try
     End Sub
