@@ -246,9 +246,20 @@ Public Class Form3
 
         On Error GoTo Fehler
 
-        ' The file list is read on the first configured instance, checked in order 0 to 3, that
+        ' The file list is read on the chosen instance when IsRemoteServerF reports it as not
+        ' remote, otherwise on the first configured instance, checked in order 0 to 3, that
         ' IsRemoteServerF reports as not remote. If none qualifies, the function returns "" and
         ' the restore runs without MOVE clauses.
+        Select Case Server
+            Case 1
+                If IsRemoteServerF(0) = False Then Conn = M_Dbfunction.GETCONN
+            Case 2
+                If IsRemoteServerF(1) = False Then Conn = M_Dbfunction.GETCONN_1
+            Case 3
+                If IsRemoteServerF(2) = False Then Conn = M_Dbfunction.GETCONN_2
+            Case 4
+                If IsRemoteServerF(3) = False Then Conn = M_Dbfunction.GETCONN_3
+        End Select
         If IsRemoteServerF(0) = False Then
             If M_Dbfunction.DB_CONN.ServerName.Trim <> "" Then
                 If Conn Is Nothing Then
@@ -291,6 +302,9 @@ Public Class Form3
         Cmd.Connection = Conn
 
         Reader = Cmd.ExecuteReader()
+        Dim DataCount As Integer = 0
+        Dim LogCount As Integer = 0
+        Dim MoveName As String = ""
 
         Do While Reader.Read
 
@@ -298,10 +312,15 @@ Public Class Form3
 
             If FileType = "d" Then
                 ' Example: LogicalName "Sales", folder "D:\Data" and NewFilename "Sales2" give
-                ' MOVE 'Sales' TO N'D:\Data\Sales2.mdf'. Later rows are appended after ", ".
-                Result = CStr(IIf(Result = "", "MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, NewFilename & ".mdf").Replace("'", "''") & "'", Result & ", MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, NewFilename & ".mdf").Replace("'", "''") & "'"))
+                ' MOVE 'Sales' TO N'D:\Data\Sales2.mdf'. Later rows are appended after ", ", and
+                ' each further file of the same type gets a numbered suffix such as "_2".
+                DataCount += 1
+                MoveName = NewFilename & CStr(IIf(DataCount = 1, "", "_" & DataCount)) & ".mdf"
+                Result = CStr(IIf(Result = "", "MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, MoveName).Replace("'", "''") & "'", Result & ", MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, MoveName).Replace("'", "''") & "'"))
             ElseIf FileType = "l" Then
-                Result = CStr(IIf(Result = "", "MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, NewFilename & "_LOG.ldf").Replace("'", "''") & "'", Result & ", MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, NewFilename & "_LOG.ldf").Replace("'", "''") & "'"))
+                LogCount += 1
+                MoveName = NewFilename & "_LOG" & CStr(IIf(LogCount = 1, "", "_" & LogCount)) & ".ldf"
+                Result = CStr(IIf(Result = "", "MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, MoveName).Replace("'", "''") & "'", Result & ", MOVE '" & CStr(M_Dbfunction.auslesen(Reader("LogicalName"))).Trim.Replace("'", "''") & "' TO N'" & Path.Combine(LabelDir.Text.Trim, MoveName).Replace("'", "''") & "'"))
             End If
         Loop
 
@@ -355,8 +374,8 @@ Fehler:
 
     ''' <summary>
     ''' True only when a database with the name in TextBox1 exists on the chosen instance, compared
-    ''' trimmed and case-insensitively. No connection or any error gives False, and the overwrite
-    ''' prompt is then skipped.
+    ''' trimmed and case-insensitively. No connection gives False, and the overwrite prompt is
+    ''' then skipped. Any other error is passed on to the caller.
     ''' </summary>
     Private Function IsDB(ByVal Server As Integer) As Boolean
         Dim Conn As SqlConnection
@@ -403,6 +422,7 @@ Fehler:
                 DBTable = Nothing
             End If
             Found = False
+            Throw
 
         Finally
 
