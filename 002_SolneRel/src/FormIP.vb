@@ -37,7 +37,7 @@ Public Class FormIP
 
 
         ' Any failure, such as a server name that does not resolve, silently ends loading with the
-        ' entries added so far and no selection.
+        ' entries added so far; only a non-empty ThisIP is selected.
         Try
             Call M_CCollection.SetLanguage(Me)
 
@@ -46,6 +46,7 @@ Public Class FormIP
             KryptonComboBox1.Items.Clear()
             If ThisIP <> "" Then
                 KryptonComboBox1.Items.Add(ThisIP)
+                KryptonComboBox1.SelectedItem = ThisIP
             End If
             For Each ipAddress As System.Net.IPAddress In System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName())
                 If M_RemoteBackup.IsValidIP(ipAddress.ToString.Trim) Then
@@ -58,14 +59,14 @@ Public Class FormIP
                 If M_RemoteBackup.IsValidIP(ipAddress.ToString.Trim) Then
                     For Each ipAddressT As System.Net.IPAddress In System.Net.Dns.GetHostAddresses(strTIP)
                         If M_RemoteBackup.IsValidIP(ipAddressT.ToString.Trim) Then
-                            If ipAddress.ToString.Split(".".ToCharArray)(0) & ipAddress.ToString.Split(".".ToCharArray)(1) & ipAddress.ToString.Split(".".ToCharArray)(2) = _
-                            ipAddressT.ToString.Split(".".ToCharArray)(0) & ipAddressT.ToString.Split(".".ToCharArray)(1) & ipAddressT.ToString.Split(".".ToCharArray)(2) Then
+                            If ipAddress.ToString.Split(".".ToCharArray)(0) & "." & ipAddress.ToString.Split(".".ToCharArray)(1) & "." & ipAddress.ToString.Split(".".ToCharArray)(2) = _
+                            ipAddressT.ToString.Split(".".ToCharArray)(0) & "." & ipAddressT.ToString.Split(".".ToCharArray)(1) & "." & ipAddressT.ToString.Split(".".ToCharArray)(2) Then
                                 strIP = ipAddress.ToString
                                 Exit For
                             End If
                         End If
-                        If strIP <> "" Then Exit For
                     Next
+                    If strIP <> "" Then Exit For
                 End If
             Next
             ' An address passed in by the caller takes precedence over the subnet suggestion.
