@@ -49,10 +49,12 @@ Public Class FormKonten
                 KDG1.Rows.Add(New String() {strM(VLH)})
             Next
         Catch ex As Exception
+            MyMessagebox.Show(ex.Message, PNAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         End Try
     End Sub
     Private Sub KDG1_CellMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles KDG1.CellMouseDoubleClick
         ' A double-click on a row closes the dialog with OK, just like the OK button.
+        If e.RowIndex < 0 Then Exit Sub
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
