@@ -24,11 +24,15 @@ Public Class FormMsg
     End Try
   End Sub
 
+  Private M_Centred As Boolean = False
+
   ''' <summary>
-  ''' This runs on every activation, so the dialog is re-sized and re-centred each time it regains
-  ''' focus, even after the user has moved it.
+  ''' This runs on every activation, but sizes and centres the dialog only the first time, so a
+  ''' position the user picks afterwards is kept.
   ''' </summary>
   Private Sub FormMsg_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+    If M_Centred Then Return
+    M_Centred = True
     SetAutoScrollMargins()
   End Sub
 
