@@ -38,6 +38,10 @@ namespace System.DirectoryServices
         public DirectoryEntries Children { get; }
         internal string Machine => machine;
 
+        /// <summary>The account's properties; userFlags reads ADS_UF_NORMAL_ACCOUNT, with ADS_UF_ACCOUNTDISABLE while locked.</summary>
+        public PropertyCollection Properties => new PropertyCollection(this);
+        internal int UserFlags => 0x200 | (File.ReadAllLines("/etc/shadow").Select(l => l.Split(':')).Any(f => f[0] == Name && f[1].StartsWith("!")) ? 2 : 0);
+
         /// <summary>Calls an ADSI method of a user or group: members, Add, Remove, Put, SetPassword.</summary>
         public object Invoke(string methodName, params object[] args)
         {
@@ -71,6 +75,18 @@ namespace System.DirectoryServices
         public void CommitChanges() => Children.Commit();
 
         public void Close() { }
+    }
+
+    public class PropertyCollection
+    {
+        readonly DirectoryEntry entry;
+        internal PropertyCollection(DirectoryEntry entry) { this.entry = entry; }
+        public PropertyValueCollection this[string name] => new PropertyValueCollection { Value = name.Equals("userFlags", StringComparison.OrdinalIgnoreCase) ? (object)entry.UserFlags : null };
+    }
+
+    public class PropertyValueCollection
+    {
+        public object Value { get; internal set; }
     }
 
     public class DirectoryEntries

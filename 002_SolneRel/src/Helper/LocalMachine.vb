@@ -171,8 +171,8 @@ Public Class LocalMachine
                     If groupDescription.Trim <> "" Then
                         groupEntry.Invoke("Put", New Object() {"Description", groupDescription})
                         groupEntry.CommitChanges()
-                        result = _operationSuccess    'group becomes item at the end
                     End If
+                    result = _operationSuccess    'group becomes item at the end
                     groupEntry.Close()
                     groupEntry.Dispose()
                 Catch ex As Exception
@@ -445,9 +445,9 @@ Public Class LocalMachine
                     Dim ADS_UF_PASSWD_CANT_CHANGE As Integer = &H40
                     Dim ADS_UF_DONT_EXPIRE_PASSWD As Integer = &H10000
 
-                    ' &H200 Or &H10000 Or &H40 = &H10240 (66112). Disabling adds &H2, giving
-                    ' &H10242 (66114).
-                    _userFlagLocal = ADS_UF_NORMAL_ACCOUNT Or ADS_UF_DONT_EXPIRE_PASSWD Or ADS_UF_PASSWD_CANT_CHANGE
+                    ' The current userFlags are kept with only &H2 cleared. Disabling adds &H2
+                    ' back.
+                    _userFlagLocal = CInt(userEntry.Properties("userFlags").Value) And Not &H2
 
                     If accountActive = False Then
                         'Disable the User Account.
@@ -455,7 +455,7 @@ Public Class LocalMachine
                         _userFlagLocal = _userFlagLocal Or ADS_UF_ACCOUNTDISABLE
                     End If
 
-                    ' Put replaces the whole userFlags value rather than toggling a single bit.
+                    ' Put writes the whole userFlags value, built from the current one above.
                     userEntry.Invoke("Put", New Object() {"userFlags", _userFlagLocal})
                     userEntry.CommitChanges()
                     result = _operationSuccess
@@ -565,21 +565,23 @@ Public Class LocalMachine
         If directoryEntry IsNot Nothing Then
             If changeUserPassword Then
                 result = SetUserPassword(userIdentity, newUserPassword)
-                If result = _operationSuccess Then
-                    ' The user is added to the new group before leaving the old one, so a failed
-                    ' add leaves them in the old group rather than in none. Equal names are
-                    ' skipped so a user is not added to and then removed from the same group.
-                    If isGroupChanged AndAlso oldGroup <> newGroup Then
-                        result = AddUserToGroup(userIdentity, newGroup)
-                        If result = _operationSuccess Then
-                            result = RemoveUserFromGroup(userIdentity, oldGroup)
-                        End If
-                    End If
+            Else
+                result = _operationSuccess
+            End If
+            If result = _operationSuccess Then
+                ' The user is added to the new group before leaving the old one, so a failed
+                ' add leaves them in the old group rather than in none. Equal names are
+                ' skipped so a user is not added to and then removed from the same group.
+                If isGroupChanged AndAlso oldGroup <> newGroup Then
+                    result = AddUserToGroup(userIdentity, newGroup)
                     If result = _operationSuccess Then
-                        result = SetUserDescription(userIdentity, userDescription)
-                        If result = _operationSuccess Then
-                            result = SetUserFlags(userIdentity, cannotChangePassword, passwordNeverExpires, accountActive)
-                        End If
+                        result = RemoveUserFromGroup(userIdentity, oldGroup)
+                    End If
+                End If
+                If result = _operationSuccess Then
+                    result = SetUserDescription(userIdentity, userDescription)
+                    If result = _operationSuccess Then
+                        result = SetUserFlags(userIdentity, cannotChangePassword, passwordNeverExpires, accountActive)
                     End If
                 End If
             End If
