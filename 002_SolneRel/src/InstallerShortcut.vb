@@ -169,7 +169,7 @@ Public Class InstallerShortcut
             ' LANG "1" only ensures that an L.txt file exists in APPPATH.
             If Context.Parameters.Item("LANG") IsNot Nothing AndAlso Context.Parameters.Item("LANG").ToString.Trim = "1" Then
                 If Not IO.File.Exists(IO.Path.Combine(Context.Parameters.Item("APPPATH").ToString.Trim, "L.txt")) Then
-                    IO.File.Create(IO.Path.Combine(Context.Parameters.Item("APPPATH").ToString.Trim, "L.txt"))
+                    IO.File.Create(IO.Path.Combine(Context.Parameters.Item("APPPATH").ToString.Trim, "L.txt")).Dispose()
                 End If
             End If
             If Context.Parameters.Item("AU") IsNot Nothing Then
