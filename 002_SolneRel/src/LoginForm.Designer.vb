@@ -57,6 +57,7 @@ Partial Class LoginForm
         'Button1
         '
         Me.Button1.AutoSize = True
+        Me.Button1.Enabled = False
         Me.Button1.Location = New System.Drawing.Point(393, 210)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(192, 46)
