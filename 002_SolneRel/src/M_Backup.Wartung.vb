@@ -132,6 +132,9 @@ Partial Module M_Backup
                     ' up to 130 characters each.
                     sy &= vbCrLf & "DECLARE @command nvarchar(4000); "
                     sy &= vbCrLf & "--DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     ' The client reads these columns back by name (icomm, iname, itab, itodo,
                     ' ifrag), so renaming one means changing the readers below. itodo is
                     ' nvarchar(10), which exactly fits the 10 characters of 'REORGANIZE'.
@@ -187,11 +190,13 @@ Partial Module M_Backup
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     ' SORT_IN_TEMPDB keeps the intermediate sort runs of the rebuild in tempdb
                     ' rather than in the user database.
-                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     ' A partition number is appended only when the index has more than one
                     ' partition. Otherwise the whole index is altered.
                     sy &= vbCrLf & "IF @partitioncount > 1"
                     sy &= vbCrLf & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    sy &= vbCrLf & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     ' The label uses the same threshold test as the command, so itodo always names
                     ' the operation actually stored in icomm.
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
@@ -278,6 +283,7 @@ Partial Module M_Backup
                         Comm = Nothing
                     End If
                 Catch ex As Exception
+                    FehlerDB = CStr(IIf(FehlerDB = "", "DB: " & DBS(i).Trim & " - " & ex.Message, FehlerDB & vbCrLf & "DB: " & DBS(i).Trim & " - " & ex.Message))
                     If Comm IsNot Nothing Then
                         Comm = Nothing
                     End If
@@ -311,6 +317,9 @@ Partial Module M_Backup
                     sy &= vbCrLf & "DECLARE @frag float;"
                     sy &= vbCrLf & "DECLARE @command nvarchar(4000); "
                     sy &= vbCrLf & "--DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     sy &= vbCrLf & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     sy &= vbCrLf & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     sy &= vbCrLf & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -342,9 +351,11 @@ Partial Module M_Backup
                     sy &= vbCrLf & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     sy &= vbCrLf & "IF @partitioncount > 1"
                     sy &= vbCrLf & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    sy &= vbCrLf & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     sy &= vbCrLf & "Else"
@@ -408,6 +419,7 @@ Partial Module M_Backup
                         Comm = Nothing
                     End If
                 Catch ex As Exception
+                    FehlerDB = CStr(IIf(FehlerDB = "", "DB: " & DBS_1(i).Trim & " - " & ex.Message, FehlerDB & vbCrLf & "DB: " & DBS_1(i).Trim & " - " & ex.Message))
                     If Comm IsNot Nothing Then
                         Comm = Nothing
                     End If
@@ -439,6 +451,9 @@ Partial Module M_Backup
                     sy &= vbCrLf & "DECLARE @frag float;"
                     sy &= vbCrLf & "DECLARE @command nvarchar(4000); "
                     sy &= vbCrLf & "--DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     sy &= vbCrLf & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     sy &= vbCrLf & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     sy &= vbCrLf & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -470,9 +485,11 @@ Partial Module M_Backup
                     sy &= vbCrLf & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     sy &= vbCrLf & "IF @partitioncount > 1"
                     sy &= vbCrLf & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    sy &= vbCrLf & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     sy &= vbCrLf & "Else"
@@ -536,6 +553,7 @@ Partial Module M_Backup
                         Comm = Nothing
                     End If
                 Catch ex As Exception
+                    FehlerDB = CStr(IIf(FehlerDB = "", "DB: " & DBS_2(i).Trim & " - " & ex.Message, FehlerDB & vbCrLf & "DB: " & DBS_2(i).Trim & " - " & ex.Message))
                     If Comm IsNot Nothing Then
                         Comm = Nothing
                     End If
@@ -567,6 +585,9 @@ Partial Module M_Backup
                     sy &= vbCrLf & "DECLARE @frag float;"
                     sy &= vbCrLf & "DECLARE @command nvarchar(4000); "
                     sy &= vbCrLf & "--DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    sy &= vbCrLf & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     sy &= vbCrLf & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     sy &= vbCrLf & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     sy &= vbCrLf & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -598,9 +619,11 @@ Partial Module M_Backup
                     sy &= vbCrLf & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    sy &= vbCrLf & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     sy &= vbCrLf & "IF @partitioncount > 1"
                     sy &= vbCrLf & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    sy &= vbCrLf & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     sy &= vbCrLf & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     sy &= vbCrLf & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     sy &= vbCrLf & "Else"
@@ -664,6 +687,7 @@ Partial Module M_Backup
                         Comm = Nothing
                     End If
                 Catch ex As Exception
+                    FehlerDB = CStr(IIf(FehlerDB = "", "DB: " & DBS_3(i).Trim & " - " & ex.Message, FehlerDB & vbCrLf & "DB: " & DBS_3(i).Trim & " - " & ex.Message))
                     If Comm IsNot Nothing Then
                         Comm = Nothing
                     End If
@@ -676,8 +700,7 @@ Partial Module M_Backup
         End If
 
         Try
-            ' Neither text has content when no index reached the minimum threshold on any server,
-            ' or when every analysis batch failed.
+            ' Neither text has content when no index reached the minimum threshold on any server.
             If sBody = "" And FehlerDB = "" Then
                 Select Case DB_CONN.RB_EE
                     Case 0
