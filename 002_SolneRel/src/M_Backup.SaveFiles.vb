@@ -103,8 +103,11 @@ Partial Module M_Backup
 
                     Next
 
-                    MyZip.Save(fnamex)
-                    MyZip.Dispose()
+                    Try
+                        MyZip.Save(fnamex)
+                    Finally
+                        MyZip.Dispose()
+                    End Try
 
                 Catch ex As Exception
                     F =
@@ -220,6 +223,13 @@ Partial Module M_Backup
                                                                              DB_CONN.BACKUPMODE.ToLower.Trim = "both",
                                                                              " via FTP", "")) & vbCrLf & vbCrLf & AllFiles
         Catch ex As Exception
+            If Not sshCp Is Nothing AndAlso sshCp.Connected Then
+                Try
+                    sshCp.Close()
+                Catch
+                End Try
+                sshCp = Nothing
+            End If
             ' Any failure in the upload phase hides the second progress bar and its label.
             PB2.Visible = False
             TZ2_LBL.Visible = False
@@ -321,7 +331,7 @@ Partial Module M_Backup
 
                     ' EntriesTotal is the running count of entries added so far, so it works as
                     ' the bar position.
-                    PB2.Value = e.EntriesTotal
+                    PB2.Value = Math.Min(e.EntriesTotal, PB2.Maximum)
                     ' Adding runs on the calling thread, so DoEvents lets the window repaint
                     ' between entries.
                     Application.DoEvents()
@@ -377,9 +387,9 @@ Partial Module M_Backup
                     Return (filexLength & " Bytes")
                 Case 1024 To 1048575
                     Return (Format((filexLength / 1024), "###0.00") & " KB")
-                Case 1048576 To 1043741824
+                Case 1048576 To 1073741823
                     Return (Format((filexLength / 1048576.0), "###0.00") & " MB")
-                Case Is > 1043741824
+                Case Is > 1073741823
                     Return (Format((filexLength / 1073741824.0), "###0.00") & " GB")
             End Select
             Return "0 bytes"
@@ -400,9 +410,9 @@ Partial Module M_Backup
                     Return (Bytes & " Bytes")
                 Case 1024 To 1048575
                     Return (Format((Bytes / 1024), "###0.00") & " KB")
-                Case 1048576 To 1043741824
+                Case 1048576 To 1073741823
                     Return (Format((Bytes / 1048576), "###0.00") & " MB")
-                Case Is > 1043741824
+                Case Is > 1073741823
                     Return (Format((Bytes / 1073741824), "###0.00") & " GB")
             End Select
             Return "0 bytes"
