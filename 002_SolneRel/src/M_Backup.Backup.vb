@@ -390,7 +390,6 @@ Partial Module M_Backup
                                 End If
                             End If
                             If remoterror = "" Then
-                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES(counter).Trim)
                                 ' The remote folder is FTP_DIR, then a slash unless FTP_DIR
                                 ' already ends with one, then the server folder. For example,
                                 ' "/backup" with server "SQL01\INST" gives "/backup/SQL01@INST".
@@ -572,6 +571,7 @@ Partial Module M_Backup
                                     ' kept in the work folder.
                                     If File.Exists(fname) = True Then File.Delete(fname)
                                 End If
+                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES(counter).Trim)
 
                             End If
 
@@ -731,7 +731,14 @@ Partial Module M_Backup
                         ' Any exception fails only this database, and the loop continues with the
                         ' next one.
                         LogMessage_al = IIf(LogMessage_al = "", DB_NAMES(counter).Trim, LogMessage_al & vbCrLf & DB_NAMES(counter).Trim)
-                        LogMessage_di = ex.Message.Trim
+                        LogMessage_di = LogMessage_di & IIf(LogMessage_di = "", "", vbCrLf) & ex.Message.Trim
+                        Try
+                            If Not sshCp Is Nothing AndAlso sshCp.Connected Then
+                                sshCp.Close()
+                                sshCp = Nothing
+                            End If
+                        Catch
+                        End Try
 
 
                     End Try
@@ -810,7 +817,6 @@ Partial Module M_Backup
                                 End If
                             End If
                             If remoterror = "" Then
-                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_1(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_1(counter).Trim)
                                 ToolStripStatusLabel1.Text = GetResstring("db_backup_FTP_Upload", New String() {DB_NAMES_1(counter).Trim})
                                 f.Update()
                                 ' The remote folder is named after ServerName_1, using the same
@@ -948,6 +954,7 @@ Partial Module M_Backup
                                     LogMessage_ft = LogMessage_ft & IIf(LogMessage_ft = "", "", vbCrLf) & ftp.upload(fname, ftp_basepath & IIf(ftp_basepath.Trim.EndsWith("/"), "", "/").Trim & DB_NAMES_1(counter).Trim & "__FULL__MANUELL__" & Now.ToString("yyyy-MM-dd HH-mm-ss") & "__.gsb")
                                     If File.Exists(fname) = True Then File.Delete(fname)
                                 End If
+                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_1(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_1(counter).Trim)
 
                             End If
 
@@ -1098,7 +1105,14 @@ Partial Module M_Backup
 
                     Catch ex As Exception
                         LogMessage_al = IIf(LogMessage_al = "", DB_NAMES_1(counter).Trim, LogMessage_al & vbCrLf & DB_NAMES_1(counter).Trim)
-                        LogMessage_di = ex.Message.Trim
+                        LogMessage_di = LogMessage_di & IIf(LogMessage_di = "", "", vbCrLf) & ex.Message.Trim
+                        Try
+                            If Not sshCp Is Nothing AndAlso sshCp.Connected Then
+                                sshCp.Close()
+                                sshCp = Nothing
+                            End If
+                        Catch
+                        End Try
 
 
                     End Try
@@ -1175,7 +1189,6 @@ Partial Module M_Backup
 
                             End If
                             If remoterror = "" Then
-                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_2(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_2(counter).Trim)
                                 ToolStripStatusLabel1.Text = GetResstring("db_backup_FTP_Upload", New String() {DB_NAMES_2(counter).Trim})
                                 f.Update()
                                 ' The remote folder is named after ServerName_2.
@@ -1309,6 +1322,7 @@ Partial Module M_Backup
                                     LogMessage_ft = LogMessage_ft & IIf(LogMessage_ft = "", "", vbCrLf) & ftp.upload(fname, ftp_basepath & IIf(ftp_basepath.Trim.EndsWith("/"), "", "/").Trim & DB_NAMES_2(counter).Trim & "__FULL__MANUELL__" & Now.ToString("yyyy-MM-dd HH-mm-ss") & "__.gsb")
                                     If File.Exists(fname) = True Then File.Delete(fname)
                                 End If
+                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_2(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_2(counter).Trim)
                             End If
 
                         Else
@@ -1456,7 +1470,14 @@ Partial Module M_Backup
 
                     Catch ex As Exception
                         LogMessage_al = IIf(LogMessage_al = "", DB_NAMES_2(counter).Trim, LogMessage_al & vbCrLf & DB_NAMES_2(counter).Trim)
-                        LogMessage_di = ex.Message.Trim
+                        LogMessage_di = LogMessage_di & IIf(LogMessage_di = "", "", vbCrLf) & ex.Message.Trim
+                        Try
+                            If Not sshCp Is Nothing AndAlso sshCp.Connected Then
+                                sshCp.Close()
+                                sshCp = Nothing
+                            End If
+                        Catch
+                        End Try
 
 
                     End Try
@@ -1531,7 +1552,6 @@ Partial Module M_Backup
 
                             End If
                             If remoterror = "" Then
-                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_3(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_3(counter).Trim)
                                 ToolStripStatusLabel1.Text = GetResstring("db_backup_FTP_Upload", New String() {DB_NAMES_3(counter).Trim})
                                 f.Update()
                                 ' The remote folder is named after ServerName_3.
@@ -1666,6 +1686,7 @@ Partial Module M_Backup
                                     LogMessage_ft = LogMessage_ft & IIf(LogMessage_ft = "", "", vbCrLf) & ftp.upload(fname, ftp_basepath & IIf(ftp_basepath.Trim.EndsWith("/"), "", "/").Trim & DB_NAMES_3(counter).Trim & "__FULL__MANUELL__" & Now.ToString("yyyy-MM-dd HH-mm-ss") & "__.gsb")
                                     If File.Exists(fname) = True Then File.Delete(fname)
                                 End If
+                                LogMessage_ok = IIf(LogMessage_ok = "", DB_NAMES_3(counter).Trim, LogMessage_ok & vbCrLf & DB_NAMES_3(counter).Trim)
 
                             End If
                         Else
@@ -1816,7 +1837,14 @@ Partial Module M_Backup
 
                     Catch ex As Exception
                         LogMessage_al = IIf(LogMessage_al = "", DB_NAMES_3(counter).Trim, LogMessage_al & vbCrLf & DB_NAMES_3(counter).Trim)
-                        LogMessage_di = ex.Message.Trim
+                        LogMessage_di = LogMessage_di & IIf(LogMessage_di = "", "", vbCrLf) & ex.Message.Trim
+                        Try
+                            If Not sshCp Is Nothing AndAlso sshCp.Connected Then
+                                sshCp.Close()
+                                sshCp = Nothing
+                            End If
+                        Catch
+                        End Try
 
 
                     End Try
