@@ -15,7 +15,7 @@ Partial Module M_Backup
             f1.ToolStripStatusLabel1.Text = GetResstring("db_task_running", {DB_CONN.TaskVor.Trim})
             ' WaitForExit blocks the UI thread, so the status text is painted first.
             Application.DoEvents()
-            Dim pro As New Process()
+            Using pro As New Process()
             pro.StartInfo.FileName = DB_CONN.TaskVor.Trim
             pro.StartInfo.Arguments = DB_CONN.TaskVorArg.Trim
             ' The "runas" verb asks Windows to start the program elevated.
@@ -36,6 +36,7 @@ Partial Module M_Backup
                     End If
                 End If
             End If
+            End Using
         Catch ex As Exception
             F &= GetResstring("db_taskvor_error") & vbNewLine & Err.Description
             TaskVor = 1
@@ -48,7 +49,7 @@ Partial Module M_Backup
             'Task Nachher
             f1.ToolStripStatusLabel1.Text = GetResstring("db_task_running", {DB_CONN.TaskNach.Trim})
             Application.DoEvents()
-            Dim pro As New Process()
+            Using pro As New Process()
             pro.StartInfo.FileName = DB_CONN.TaskNach.Trim
             pro.StartInfo.Arguments = DB_CONN.TaskNachArg.Trim
             pro.Start()
@@ -63,6 +64,7 @@ Partial Module M_Backup
                     End If
                 End If
             End If
+            End Using
         Catch ex As Exception
             F &= GetResstring("db_tasknach_error") & vbNewLine & Err.Description
             TaskNach = 1
