@@ -466,7 +466,7 @@ Partial Module M_Backup
                 End If
 
             End If
-            File.Copy(DBvac, Path.Combine(Path.GetDirectoryName(FileN), Path.GetFileNameWithoutExtension(FileN) & ".bak"))
+            File.Copy(DBvac, Path.Combine(Path.GetDirectoryName(FileN), Path.GetFileNameWithoutExtension(FileN) & ".bak"), True)
 
             If File.Exists(DBvac) Then
                 Try
