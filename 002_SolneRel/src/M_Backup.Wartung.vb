@@ -101,6 +101,8 @@ Partial Module M_Backup
                     mailm.Body = GetResstring("Mail_nodirectanswer") & vbCrLf & vbCrLf
                     mailm.Body = mailm.Body & PNAME & " " & Chr(34) & GetAllServerName() & Chr(34) & GetResstring("backup_start_wartung")
                     SMTPMAIL.Send(mailm)
+                    mailm.Dispose()
+                    SMTPMAIL.Dispose()
             End Select
         Catch
         End Try

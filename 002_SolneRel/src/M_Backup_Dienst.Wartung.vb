@@ -56,7 +56,7 @@ Partial Module M_Backup_Dienst
             ' Only RB_EM = 2 sends the start mail.
             Select Case DB_CONN.RB_EM
                 Case 2
-                    Dim mySmtpClient As New SmtpClient
+                    Using mySmtpClient As New SmtpClient
                     ' Timeout is in milliseconds, so the send waits at most 60 seconds.
                     mySmtpClient.Timeout = 60000
                     mySmtpClient.EnableSsl = DB_CONN.smtp_ssl
@@ -73,7 +73,7 @@ Partial Module M_Backup_Dienst
                         mySmtpClient.Credentials = SMTP_USER
                     End If
 
-                    Dim myMail As New MailMessage()
+                    Using myMail As New MailMessage()
                     ' An empty or malformed sender address makes MailAddress throw, which also
                     ' skips the mail without a message.
                     myMail.From = New MailAddress(DB_CONN.smtp_absender.Trim)
@@ -92,6 +92,8 @@ Partial Module M_Backup_Dienst
                     myMail.Body = myMail.Body & """" & M_Backup.GetAllServerName & """" & GetResstring("backup_start_wartung")
 
                     mySmtpClient.Send(myMail)
+                    End Using
+                    End Using
             End Select
 
         Catch ex As Exception
@@ -130,6 +132,9 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "DECLARE @command nvarchar(4000); "
 
                     Abfrage = Abfrage & vbNewLine & "--DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     ' #MyTempTable collects one row per partition to process: icomm holds the
                     ' ALTER INDEX text, iname and itab the bracketed names, itodo REBUILD or
                     ' REORGANIZE, and ifrag the fragmentation percent. The VB loop reads these
@@ -183,11 +188,13 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     ' SORT_IN_TEMPDB = ON puts the intermediate sort of the rebuild in tempdb
                     ' rather than in the user database.
-                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     ' Only an index spread over more than one partition gets a PARTITION clause;
                     ' with a single partition the whole index is processed.
                     Abfrage = Abfrage & vbNewLine & "IF @partitioncount > 1"
                     Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     ' This test must use the same threshold as the two SET lines above so that the
                     ' itodo label matches the command stored in icomm.
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
@@ -296,8 +303,9 @@ Partial Module M_Backup_Dienst
 
                 Catch e As Exception
                     ' An error while listing, such as a database that cannot be opened, ends work
-                    ' on this database and moves on to the next one. Nothing is added to either
-                    ' report for it.
+                    ' on this database and moves on to the next one. The database and the error
+                    ' go into the error report.
+                    MsgFehler = IIf(MsgFehler = "", "DB: " & konv_databases(t).Trim & " - " & e.Message, MsgFehler & vbNewLine & "DB: " & konv_databases(t).Trim & " - " & e.Message)
                     If Not Rst2 Is Nothing Then
                         Rst2 = Nothing
                     End If
@@ -334,6 +342,9 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "DECLARE @command nvarchar(4000); "
 
                     Abfrage = Abfrage & vbNewLine & "--DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     Abfrage = Abfrage & vbNewLine & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     Abfrage = Abfrage & vbNewLine & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     Abfrage = Abfrage & vbNewLine & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -365,9 +376,11 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     Abfrage = Abfrage & vbNewLine & "IF @partitioncount > 1"
                     Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     Abfrage = Abfrage & vbNewLine & "Else"
@@ -449,6 +462,7 @@ Partial Module M_Backup_Dienst
                     End If
 
                 Catch e As Exception
+                    MsgFehler = IIf(MsgFehler = "", "DB: " & konv_databases_1(t).Trim & " - " & e.Message, MsgFehler & vbNewLine & "DB: " & konv_databases_1(t).Trim & " - " & e.Message)
                     If Not Rst2 Is Nothing Then
                         Rst2 = Nothing
                     End If
@@ -483,6 +497,9 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "DECLARE @command nvarchar(4000); "
 
                     Abfrage = Abfrage & vbNewLine & "--DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     Abfrage = Abfrage & vbNewLine & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     Abfrage = Abfrage & vbNewLine & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     Abfrage = Abfrage & vbNewLine & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -514,9 +531,11 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     Abfrage = Abfrage & vbNewLine & "IF @partitioncount > 1"
                     Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     Abfrage = Abfrage & vbNewLine & "Else"
@@ -600,6 +619,7 @@ Partial Module M_Backup_Dienst
                     End If
 
                 Catch e As Exception
+                    MsgFehler = IIf(MsgFehler = "", "DB: " & konv_databases_2(t).Trim & " - " & e.Message, MsgFehler & vbNewLine & "DB: " & konv_databases_2(t).Trim & " - " & e.Message)
                     If Not Rst2 Is Nothing Then
                         Rst2 = Nothing
                     End If
@@ -634,6 +654,9 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "DECLARE @command nvarchar(4000); "
 
                     Abfrage = Abfrage & vbNewLine & "--DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF CURSOR_STATUS('global', 'partitions') >= -1 DEALLOCATE partitions;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#work_to_do') IS NOT NULL DROP TABLE #work_to_do;"
+                    Abfrage = Abfrage & vbNewLine & "IF OBJECT_ID('tempdb..#MyTempTable') IS NOT NULL DROP TABLE #MyTempTable;"
                     Abfrage = Abfrage & vbNewLine & "CREATE TABLE #MyTempTable (icomm nvarchar(4000),iname nvarchar(130),itab nvarchar(130),itodo nvarchar(10),ifrag float)"
                     Abfrage = Abfrage & vbNewLine & "-- Conditionally select tables and indexes from the sys.dm_db_index_physical_stats function and convert object and index IDs to names."
                     Abfrage = Abfrage & vbNewLine & "SELECT object_id AS objectid,index_id AS indexid,partition_number AS partitionnum,avg_fragmentation_in_percent AS frag"
@@ -665,9 +688,11 @@ Partial Module M_Backup_Dienst
                     Abfrage = Abfrage & vbNewLine & "IF @frag < " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REORGANIZE';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
-                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD WITH (SORT_IN_TEMPDB = ON)';"
+                    Abfrage = Abfrage & vbNewLine & "SET @command = N'ALTER INDEX ' + @indexname + N' ON ' + @schemaname + N'.' + @objectname + N' REBUILD';"
                     Abfrage = Abfrage & vbNewLine & "IF @partitioncount > 1"
                     Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' PARTITION=' + CAST(@partitionnum AS nvarchar(10));"
+                    Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
+                    Abfrage = Abfrage & vbNewLine & "SET @command = @command + N' WITH (SORT_IN_TEMPDB = ON)';"
                     Abfrage = Abfrage & vbNewLine & "IF @frag >= " & DB_CONN.IndexProz_max.ToString("00.0").Trim.Replace(",", ".")
                     Abfrage = Abfrage & vbNewLine & "INSERT INTO #MyTempTable VALUES (@command,@indexname,@objectname,N'REBUILD',@frag);"
                     Abfrage = Abfrage & vbNewLine & "Else"
@@ -749,6 +774,7 @@ Partial Module M_Backup_Dienst
                     End If
 
                 Catch e As Exception
+                    MsgFehler = IIf(MsgFehler = "", "DB: " & konv_databases_3(t).Trim & " - " & e.Message, MsgFehler & vbNewLine & "DB: " & konv_databases_3(t).Trim & " - " & e.Message)
                     If Not Rst2 Is Nothing Then
                         Rst2 = Nothing
                     End If
