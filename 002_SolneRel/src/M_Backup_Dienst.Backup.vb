@@ -411,12 +411,11 @@ Partial Module M_Backup_Dienst
                 ' 34) drops the last two hex digits, and the braces bring the length back to 36.
                 _Pre = "{" & Guid.NewGuid().ToString.Substring(0, 34) & "}"
 
-                ' Here and in the per-database Catch, ErrStr is overwritten, not appended. Only
-                ' Remote_Backup messages are joined with line breaks, so the report keeps only
-                ' what was added since the most recent overwrite.
+                ' ErrStr collects connection errors, Remote_Backup messages and caught exceptions,
+                ' joined with line breaks.
                 If DB_CONN.ServerName.Trim <> "" Then
                     If DB_CONN.NoConnection Then
-                        ErrStr = GetResstring("backup_con_err", DB_CONN.ServerName)
+                        ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & GetResstring("backup_con_err", DB_CONN.ServerName)
                     End If
                 End If
                 ' IsRemoteServerF counts server slots from 0, while Remote_Backup below is passed
@@ -462,6 +461,7 @@ Partial Module M_Backup_Dienst
                                     ' closed right after; the upload below opens another one. A
                                     ' session is closed only while it still reports Connected.
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                    Try
                                     If _SFTPS.Connected = False Then
                                         _SFTPS.Connect()
                                     End If
@@ -475,12 +475,14 @@ Partial Module M_Backup_Dienst
                                             _SFTPS.Mkdir(_FTPDir)
                                         End If
                                     End If
+                                    Finally
                                     If _SFTPS IsNot Nothing Then
                                         If _SFTPS.Connected Then
                                             _SFTPS.Close()
                                             _SFTPS = Nothing
                                         End If
                                     End If
+                                    End Try
 
                                 Else
                                     'FTPS
@@ -618,16 +620,19 @@ Partial Module M_Backup_Dienst
                                         'SFTP
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                        Try
                                         If _SFTPS.Connected = False Then
                                             _SFTPS.Connect()
                                         End If
                                         _SFTPS.Put(_File, _FTPDir & CStr(IIf(_FTPDir.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
                                         If _SFTPS IsNot Nothing Then
                                             If _SFTPS.Connected Then
                                                 _SFTPS.Close()
                                                 _SFTPS = Nothing
                                             End If
                                         End If
+                                        End Try
                                     Else
                                         'FTPS
                                         _FTPS = GETFTPS(_FTPS)
@@ -732,7 +737,7 @@ Partial Module M_Backup_Dienst
                             ' The database is listed as failed even when the exception came after
                             ' the backup itself, for example during upload or move.
                             _backupadde = IIf(_backupadde = "", DATABASES(i).Trim, _backupadde & vbCrLf & DATABASES(i).Trim)
-                            ErrStr = ex.Message.Trim
+                            ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & ex.Message.Trim
                         End Try
 
                         'Um bei Resetbackup berücksichtigt zu werden, um gelöschten DBs eine neue ID zu geben
@@ -816,7 +821,7 @@ Partial Module M_Backup_Dienst
                 ' by all four servers.
                 If DB_CONN.ServerName_1.Trim <> "" Then
                     If DB_CONN.NoConnection_1 Then
-                        ErrStr = GetResstring("backup_con_err", DB_CONN.ServerName_1)
+                        ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & GetResstring("backup_con_err", DB_CONN.ServerName_1)
                     End If
                 End If
                 ' Slot 1 pairs IsRemoteServerF(1) with Remote_Backup(..., 2, ...).
@@ -846,6 +851,7 @@ Partial Module M_Backup_Dienst
                                     'SFTP
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                    Try
                                     If _SFTPS.Connected = False Then
                                         _SFTPS.Connect()
                                     End If
@@ -859,12 +865,14 @@ Partial Module M_Backup_Dienst
                                             _SFTPS.Mkdir(_FTPDir_1)
                                         End If
                                     End If
+                                    Finally
                                     If _SFTPS IsNot Nothing Then
                                         If _SFTPS.Connected Then
                                             _SFTPS.Close()
                                             _SFTPS = Nothing
                                         End If
                                     End If
+                                    End Try
 
                                 Else
                                     'FTPS
@@ -955,16 +963,19 @@ Partial Module M_Backup_Dienst
                                         'SFTP
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                        Try
                                         If _SFTPS.Connected = False Then
                                             _SFTPS.Connect()
                                         End If
                                         _SFTPS.Put(_File, _FTPDir_1 & CStr(IIf(_FTPDir_1.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
                                         If _SFTPS IsNot Nothing Then
                                             If _SFTPS.Connected Then
                                                 _SFTPS.Close()
                                                 _SFTPS = Nothing
                                             End If
                                         End If
+                                        End Try
                                     Else
                                         'FTPS
                                         _FTPS = GETFTPS(_FTPS)
@@ -1045,7 +1056,7 @@ Partial Module M_Backup_Dienst
 
                         Catch ex As Exception
                             _backupadde = IIf(_backupadde = "", DATABASES_1(i).Trim, _backupadde & vbCrLf & DATABASES_1(i).Trim)
-                            ErrStr = ex.Message.Trim
+                            ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & ex.Message.Trim
 
                         End Try
 
@@ -1118,7 +1129,7 @@ Partial Module M_Backup_Dienst
 
                 If DB_CONN.ServerName_2.Trim <> "" Then
                     If DB_CONN.NoConnection_2 Then
-                        ErrStr = GetResstring("backup_con_err", DB_CONN.ServerName_2)
+                        ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & GetResstring("backup_con_err", DB_CONN.ServerName_2)
                     End If
                 End If
                 ' Slot 2 pairs IsRemoteServerF(2) with Remote_Backup(..., 3, ...).
@@ -1144,6 +1155,7 @@ Partial Module M_Backup_Dienst
                                     'SFTP
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                    Try
                                     If _SFTPS.Connected = False Then
                                         _SFTPS.Connect()
                                     End If
@@ -1157,12 +1169,14 @@ Partial Module M_Backup_Dienst
                                             _SFTPS.Mkdir(_FTPDir_2)
                                         End If
                                     End If
+                                    Finally
                                     If _SFTPS IsNot Nothing Then
                                         If _SFTPS.Connected Then
                                             _SFTPS.Close()
                                             _SFTPS = Nothing
                                         End If
                                     End If
+                                    End Try
 
                                 Else
                                     'FTPS
@@ -1249,16 +1263,19 @@ Partial Module M_Backup_Dienst
                                         'SFTP
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                        Try
                                         If _SFTPS.Connected = False Then
                                             _SFTPS.Connect()
                                         End If
                                         _SFTPS.Put(_File, _FTPDir_2 & CStr(IIf(_FTPDir_2.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
                                         If _SFTPS IsNot Nothing Then
                                             If _SFTPS.Connected Then
                                                 _SFTPS.Close()
                                                 _SFTPS = Nothing
                                             End If
                                         End If
+                                        End Try
                                     Else
                                         'FTPS
                                         _FTPS = GETFTPS(_FTPS)
@@ -1344,7 +1361,7 @@ Partial Module M_Backup_Dienst
 
                         Catch ex As Exception
                             _backupadde = IIf(_backupadde = "", DATABASES_2(i).Trim, _backupadde & vbCrLf & DATABASES_2(i).Trim)
-                            ErrStr = ex.Message.Trim
+                            ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & ex.Message.Trim
                         End Try
 
                         'Um bei Resetbackup berücksichtigt zu werden, um gelöschten DBs eine neue ID zu geben
@@ -1416,7 +1433,7 @@ Partial Module M_Backup_Dienst
 
                 If DB_CONN.ServerName_3.Trim <> "" Then
                     If DB_CONN.NoConnection_3 Then
-                        ErrStr = GetResstring("backup_con_err", DB_CONN.ServerName_3)
+                        ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & GetResstring("backup_con_err", DB_CONN.ServerName_3)
                     End If
                 End If
                 ' Slot 3 pairs IsRemoteServerF(3) with Remote_Backup(..., 4, ...).
@@ -1443,6 +1460,7 @@ Partial Module M_Backup_Dienst
                                     'SFTP
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                    Try
                                     If _SFTPS.Connected = False Then
                                         _SFTPS.Connect()
                                     End If
@@ -1456,12 +1474,14 @@ Partial Module M_Backup_Dienst
                                             _SFTPS.Mkdir(_FTPDir_3)
                                         End If
                                     End If
+                                    Finally
                                     If _SFTPS IsNot Nothing Then
                                         If _SFTPS.Connected Then
                                             _SFTPS.Close()
                                             _SFTPS = Nothing
                                         End If
                                     End If
+                                    End Try
 
                                 Else
                                     'FTPS
@@ -1549,16 +1569,19 @@ Partial Module M_Backup_Dienst
                                         'SFTP
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                                        Try
                                         If _SFTPS.Connected = False Then
                                             _SFTPS.Connect()
                                         End If
                                         _SFTPS.Put(_File, _FTPDir_3 & CStr(IIf(_FTPDir_3.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
                                         If _SFTPS IsNot Nothing Then
                                             If _SFTPS.Connected Then
                                                 _SFTPS.Close()
                                                 _SFTPS = Nothing
                                             End If
                                         End If
+                                        End Try
                                     Else
                                         'FTPS
                                         _FTPS = GETFTPS(_FTPS)
@@ -1641,7 +1664,7 @@ Partial Module M_Backup_Dienst
 
                         Catch ex As Exception
                             _backupadde = IIf(_backupadde = "", DATABASES_3(i).Trim, _backupadde & vbCrLf & DATABASES_3(i).Trim)
-                            ErrStr = ex.Message.Trim
+                            ErrStr &= CStr(IIf(ErrStr = "", "", vbCrLf)) & ex.Message.Trim
                         End Try
 
                         'Um bei Resetbackup berücksichtigt zu werden, um gelöschten DBs eine neue ID zu geben
