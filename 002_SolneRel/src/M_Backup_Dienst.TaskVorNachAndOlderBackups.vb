@@ -6,7 +6,7 @@ Partial Module M_Backup_Dienst
     ''' </summary>
     Private Function TaskVor_Dienst(ByRef F As String) As Integer
         Try
-            Dim UpdateProcess As New Process()
+            Using UpdateProcess As New Process()
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = DB_CONN.TaskVor.Trim
             startInfo.Arguments = DB_CONN.TaskVorArg.Trim
@@ -27,6 +27,7 @@ Partial Module M_Backup_Dienst
                     End If
                 End If
             End If
+            End Using
         Catch ex As Exception
             ' Inside a Catch, Err.Description holds the message of the caught exception.
             F &= GetResstring("db_taskvor_error") & vbNewLine & Err.Description
@@ -39,7 +40,7 @@ Partial Module M_Backup_Dienst
     ''' </summary>
     Private Function TaskNach_Dienst(ByRef F As String) As Integer
         Try
-            Dim UpdateProcess As New Process()
+            Using UpdateProcess As New Process()
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = DB_CONN.TaskNach.Trim
             startInfo.Arguments = DB_CONN.TaskNachArg.Trim
@@ -57,6 +58,7 @@ Partial Module M_Backup_Dienst
                     End If
                 End If
             End If
+            End Using
         Catch ex As Exception
             F &= "Fehler beim Ausführen des Tasks nach der Sicherung: " & vbNewLine & Err.Description
             TaskNach_Dienst = 1
@@ -318,12 +320,11 @@ Partial Module M_Backup_Dienst
                     Try
                         filename = FLIST(I)
                         If DBNAME.Trim.ToLower = System.IO.Path.GetFileNameWithoutExtension(FLIST(I)).Split({"__"}, StringSplitOptions.None)(0).Trim.ToLower Then
-                            ' Parts 1 to 3 are split from the full path, not the bare file name.
-                            ' Left(…, 10) keeps only the date and drops the extension still
-                            ' attached to part 3.
-                            If (CCDATE(Left(FLIST(I).Split({"__"}, StringSplitOptions.None)(3).Trim, 10))).AddDays(DB_CONN.Aufbewahrung) <= ici And FLIST(I).Split({"__"}, StringSplitOptions.None)(1).Trim.ToUpper = "FULL" Then
+                            ' Parts 1 to 3 are split from the bare file name without extension.
+                            ' Left(…, 10) keeps only the date of part 3.
+                            If (CCDATE(Left(System.IO.Path.GetFileNameWithoutExtension(FLIST(I)).Split({"__"}, StringSplitOptions.None)(3).Trim, 10))).AddDays(DB_CONN.Aufbewahrung) <= ici And System.IO.Path.GetFileNameWithoutExtension(FLIST(I)).Split({"__"}, StringSplitOptions.None)(1).Trim.ToUpper = "FULL" Then
                                 Try
-                                    MyID = FLIST(I).Split({"__"}, StringSplitOptions.None)(2).Trim
+                                    MyID = System.IO.Path.GetFileNameWithoutExtension(FLIST(I)).Split({"__"}, StringSplitOptions.None)(2).Trim
                                     DelSameIDBackups_Dienst(Path, DBNAME, MyID)
                                 Catch ex As Exception
 
