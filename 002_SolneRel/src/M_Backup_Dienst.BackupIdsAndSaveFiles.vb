@@ -154,7 +154,7 @@ Partial Module M_Backup_Dienst
                     Try
                         Dim F As String = FS(c)
                         If DBNAME.Trim.ToLower = IO.Path.GetFileNameWithoutExtension(F).Split(New String() {"__"}, StringSplitOptions.None)(0).Trim.ToLower Then
-                            If F.Split(New String() {"__"}, StringSplitOptions.None)(1).Trim.ToUpper = "DIFF" And ID = CInt(F.Split(New String() {"__"}, StringSplitOptions.None)(2).Trim) Then
+                            If IO.Path.GetFileNameWithoutExtension(F).Split(New String() {"__"}, StringSplitOptions.None)(1).Trim.ToUpper = "DIFF" And ID = CInt(IO.Path.GetFileNameWithoutExtension(F).Split(New String() {"__"}, StringSplitOptions.None)(2).Trim) Then
 
                                 Try
                                     IO.File.Delete(F)
@@ -310,6 +310,7 @@ Partial Module M_Backup_Dienst
             End If
             If DB_CONN.FTP_MODE = 2 Then
                 Dim FTPEs As New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
+                Try
                 If FTPEs.Connected = False Then FTPEs.Connect()
                 FTP_W_DIR = DB_CONN.FTP_DIR
                 If FTPEs.DirExist(FTP_W_DIR) = False Then
@@ -324,12 +325,14 @@ Partial Module M_Backup_Dienst
                     End If
                 End If
                 FTPEs.Put(ZPath, FTP_W_DIR & CStr(IIf(FTP_W_DIR.Trim.EndsWith("/"), "", "/")).Trim & IO.Path.GetFileName(ZPath))
+                Finally
                 If FTPEs IsNot Nothing Then
                     If FTPEs.Connected = True Then
                         FTPEs.Close()
                         If FTPEs IsNot Nothing Then FTPEs = Nothing
                     End If
                 End If
+                End Try
             Else
                 FTP_W_DIR = DB_CONN.FTP_DIR
                 FTPE = M_Dbfunction.GETFTPS(FTPE)
