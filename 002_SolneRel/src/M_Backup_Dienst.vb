@@ -257,7 +257,10 @@ Partial Module M_Backup_Dienst
                         Sendmail.BodyEncoding = System.Text.Encoding.UTF8
                         Sendmail.Body = GetResString("Mail_nodirectanswer") & vbCrLf & vbCrLf
                         Sendmail.Body &= GetResString("error_task_auto") & " " & ex.Message
-                        Sendsmtp.Send(Sendmail)
+                        Try
+                            Sendsmtp.Send(Sendmail)
+                        Catch
+                        End Try
                 End Select
 
                 Try
