@@ -227,12 +227,15 @@ Module M_CCollection
                 For i As Integer = 0 To ZusatzControls.GetUpperBound(0)
                     ' CollectedControls leaves out its root, so a KryptonButton passed directly is
                     ' captioned here. Other root objects get no caption of their own.
-                    If TypeOf ZusatzControls(i) Is ComponentFactory.Krypton.Toolkit.KryptonButton Then
-                        If Not CType(ZusatzControls(i), Windows.Forms.Control).Tag Is Nothing Then
-                            If CType(ZusatzControls(i), Windows.Forms.Control).Tag.ToString.Trim.StartsWith("\") Then CType(ZusatzControls(i), Windows.Forms.Control).Text = _
-                            CType(ZusatzControls(i), Windows.Forms.Control).Tag.ToString.Trim.Split(New String() {"__"}, StringSplitOptions.None)(Lang + 1).Replace("%PNAME%", M_Functions.PNAME).Replace("%MNAME%", M_Functions.MNAME)
+                    Try
+                        If TypeOf ZusatzControls(i) Is ComponentFactory.Krypton.Toolkit.KryptonButton Then
+                            If Not CType(ZusatzControls(i), Windows.Forms.Control).Tag Is Nothing Then
+                                If CType(ZusatzControls(i), Windows.Forms.Control).Tag.ToString.Trim.StartsWith("\") Then CType(ZusatzControls(i), Windows.Forms.Control).Text = _
+                                CType(ZusatzControls(i), Windows.Forms.Control).Tag.ToString.Trim.Split(New String() {"__"}, StringSplitOptions.None)(Lang + 1).Replace("%PNAME%", M_Functions.PNAME).Replace("%MNAME%", M_Functions.MNAME)
+                            End If
                         End If
-                    End If
+                    Catch ex As Exception
+                    End Try
                     For Each svalue As Object In CollectedControls(ZusatzControls(i))
                         Try
                             Select Case True
