@@ -325,6 +325,7 @@ Module M_Dbfunction
 
             End If
             If SQLCON.State <> ConnectionState.Open Then SQLCON.Open()
+            SQLCON.Dispose()
             If SQLCON IsNot Nothing Then SQLCON = Nothing
             If CONSTR_O IsNot Nothing Then CONSTR_O = Nothing
             Return True
