@@ -23,6 +23,7 @@ Module M_Functions
                 Return False
             Else
                 p.EndConnect(result)
+                p.Close()
                 Return True
             End If
         Catch ex As Exception
@@ -103,18 +104,14 @@ Module M_Functions
     End Function
     Public Sub WaitForSeconds(ByVal Sek As Integer)
         On Error Resume Next
-        Dim StartTime, EndTime As Double
-        StartTime = Microsoft.VisualBasic.Timer
-        EndTime = StartTime + (Sek)
-        While Microsoft.VisualBasic.Timer < EndTime
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While sw.Elapsed.TotalSeconds < Sek
         End While
     End Sub
     Public Sub WaitForMinutes(ByVal Min As Integer)
         On Error Resume Next
-        Dim StartTime, EndTime As Double
-        StartTime = Microsoft.VisualBasic.Timer
-        EndTime = StartTime + (Min * 60)
-        While Microsoft.VisualBasic.Timer < EndTime
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While sw.Elapsed.TotalSeconds < (Min * 60)
         End While
     End Sub
 
