@@ -188,7 +188,7 @@ Module M_RemoteBackup
             System.Threading.Thread.Sleep(TimeSpan.FromSeconds(1))
         End While
 
-        ERROR_STR = REM_ERROR
+        ERROR_STR = REM_ERROR & IIf(REM_ERROR = "" Or ERROR_STR = "", "", vbNewLine) & ERROR_STR
         Select Case ResultID
             Case 0, 10 '[HOST OK] SqlException OK
             Case 100
@@ -305,7 +305,7 @@ Module M_RemoteBackup
             System.Threading.Thread.Sleep(TimeSpan.FromSeconds(1))
         End While
 
-        ERROR_STR = REM_ERROR
+        ERROR_STR = REM_ERROR & IIf(REM_ERROR = "" Or ERROR_STR = "", "", vbNewLine) & ERROR_STR
         Select Case ResultID
             Case 0, 10 '[HOST OK] SqlException OK
             Case 100
@@ -365,6 +365,7 @@ Module MyTcpListener
         End If
     End Sub
     Public Sub mainserverRestore()
+        RemoveHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionEventRaised
         AddHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionEventRaised
 
         Dim fs As System.IO.FileStream
@@ -403,7 +404,6 @@ Module MyTcpListener
                 fifomo = fs.Length
                 GotClient = True
                 While GotClient
-                    tcpClient = New TcpClient
                     tcpClient = TcpListener.AcceptTcpClient
 
                     'Allows us the get the stream of data being sent
@@ -436,6 +436,8 @@ Module MyTcpListener
             'NImmt Namesrevice Kan sich nicch verbinden
 
             REM_ERROR = "SocketException: " & ex.Message
+        Catch ex As IOException
+            REM_ERROR = ex.Message
         Finally
             Try
                 fs.Close()
@@ -457,6 +459,7 @@ Module MyTcpListener
         End Try
     End Sub
     Public Sub mainserverBackup()
+        RemoveHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionEventRaised
         AddHandler System.AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionEventRaised
 
         Dim fs As System.IO.FileStream
@@ -494,9 +497,8 @@ Module MyTcpListener
 
                 GotClient = True
                 While GotClient
-                    tcpClient = New TcpClient
-                    tcpClient.ReceiveTimeout = 40000
                     tcpClient = TcpListener.AcceptTcpClient
+                    tcpClient.ReceiveTimeout = 40000
 
                     'Allows us the get the stream of data being sent
                     Dim networkStream As NetworkStream = tcpClient.GetStream
@@ -540,6 +542,8 @@ Module MyTcpListener
         Catch ex As Sockets.SocketException
             'NImmt Namesrevice Kan sich nicch verbinden
             REM_ERROR = "SocketException: " & ex.Message
+        Catch ex As IOException
+            REM_ERROR = ex.Message
         Finally
             Try
                 fs.Close()
