@@ -13,6 +13,11 @@ Module RegNet
         HKEY_CLASSESROOT = 2
     End Enum
 
+    Private Sub CloseKeys(ByVal KeyH As RegistryKey, ByVal BaseH As RegistryKey)
+        If KeyH IsNot Nothing Then KeyH.Close()
+        If BaseH IsNot Nothing Then BaseH.Close()
+    End Sub
+
 
     ''' <summary>
     ''' Returns the subkey names, or Nothing when the key is missing or access fails; a non-empty
@@ -20,7 +25,7 @@ Module RegNet
     ''' </summary>
     Public Function REG_GETSubKeys(ByVal Loc As RegLoc, ByVal KeyPath As String, Optional ByVal Host As String = "") As String()
         On Error GoTo errout
-        Dim Result() As String = Nothing : Dim KeyH As RegistryKey = Nothing
+        Dim Result() As String = Nothing : Dim KeyH As RegistryKey = Nothing : Dim BaseH As RegistryKey = Nothing
         If Result IsNot Nothing Then
             Result = Nothing
         End If
@@ -30,27 +35,29 @@ Module RegNet
                 If Host = "" Then
                     KeyH = Registry.CurrentUser.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
             Case RegLoc.HKEY_LOCAL_MACHINE
                 If Host = "" Then
                     KeyH = Registry.LocalMachine.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
             Case RegLoc.HKEY_CLASSESROOT
                 If Host = "" Then
                     KeyH = Registry.ClassesRoot.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
         End Select
 
         If KeyH IsNot Nothing Then Result = KeyH.GetSubKeyNames()
+        CloseKeys(KeyH, BaseH)
 
         Return Result
 
 errout:
+        CloseKeys(KeyH, BaseH)
         If Result IsNot Nothing Then Result = Nothing
         Return Result
         Resume Next
@@ -63,26 +70,26 @@ errout:
     Public Function REG_GETSubValues(ByVal Loc As RegLoc, ByVal KeyPath As String, Optional ByVal IfValue As String = "", Optional ByVal Host As String = "", Optional ByVal Vorgabe As Object = Nothing) As String()
         On Error GoTo errout
         Dim Result() As String = Nothing : Dim t As Integer = Nothing : Dim KeyH As RegistryKey = Nothing
-        Dim keyvalues() As String = Nothing
+        Dim keyvalues() As String = Nothing : Dim BaseH As RegistryKey = Nothing
 
         Select Case Loc
             Case RegLoc.HKEY_CURRENT_USER
                 If Host = "" Then
                     KeyH = Registry.CurrentUser.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
             Case RegLoc.HKEY_LOCAL_MACHINE
                 If Host = "" Then
                     KeyH = Registry.LocalMachine.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
             Case RegLoc.HKEY_CLASSESROOT
                 If Host = "" Then
                     KeyH = Registry.ClassesRoot.OpenSubKey(KeyPath)
                 Else
-                    KeyH = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host).OpenSubKey(KeyPath)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host) : KeyH = BaseH.OpenSubKey(KeyPath)
                 End If
         End Select
 
@@ -91,27 +98,28 @@ errout:
 
             If IfValue <> "" And keyvalues IsNot Nothing Then
                 For i As Integer = 0 To keyvalues.GetLength(0) - 1
-                    ' Value names are looked up trimmed and lower-cased, and the data must equal
-                    ' the trimmed, lower-cased IfValue, so data stored with capitals or spaces
-                    ' never matches.
-                    If KeyH.GetValue(keyvalues(i).Trim.ToLower, "") = IfValue.Trim.ToLower Then
+                    ' The data is compared trimmed and lower-cased with the trimmed, lower-cased
+                    ' IfValue, so the match ignores case and surrounding spaces.
+                    If CStr(KeyH.GetValue(keyvalues(i), "")).Trim.ToLower = IfValue.Trim.ToLower Then
                         ' Grows the result by one slot per match, so t always equals the number of
                         ' names found.
                         ReDim Preserve Result(t)
-                        Result(t) = keyvalues(i).Trim.ToLower
+                        Result(t) = keyvalues(i)
                         t += 1
                     End If
                 Next
+                CloseKeys(KeyH, BaseH)
                 ' Vorgabe is only used when nothing matched, and it has to be a string array at
                 ' run time, otherwise the conversion fails and errout returns Nothing.
                 If Vorgabe IsNot Nothing Then If Result Is Nothing Then Result = Vorgabe
                 Return Result
             Else
-
+                CloseKeys(KeyH, BaseH)
                 If Vorgabe IsNot Nothing Then If keyvalues Is Nothing Then keyvalues = Vorgabe
                 Return keyvalues
             End If
         Else
+            CloseKeys(KeyH, BaseH)
             If Vorgabe IsNot Nothing Then Return Vorgabe
         End If
 
@@ -119,6 +127,7 @@ errout:
         Return Result
 
 errout:
+        CloseKeys(KeyH, BaseH)
         If Result IsNot Nothing Then Result = Nothing
         Return Result
         Resume Next
@@ -143,11 +152,13 @@ errout:
                 If KeyH IsNot Nothing Then KeyH.DeleteValue(Keyname)
         End Select
 
+        CloseKeys(KeyH, Nothing)
         Result = True
 
         Return Result
 
 errout:
+        CloseKeys(KeyH, Nothing)
         Result = False
         Return Result
         Resume Next
@@ -173,11 +184,13 @@ errout:
                 If KeyH IsNot Nothing Then KeyH.DeleteSubKeyTree(Keyname)
         End Select
 
+        CloseKeys(KeyH, Nothing)
         Result = True
 
         Return Result
 
 errout:
+        CloseKeys(KeyH, Nothing)
         Result = False
         Return Result
         Resume Next
@@ -208,11 +221,13 @@ errout:
                 KeyH.SetValue(Keyname, Value)
         End Select
 
+        CloseKeys(KeyH, Nothing)
         Result = True
 
         Return Result
 
 errout:
+        CloseKeys(KeyH, Nothing)
         Result = False
         Return Result
         Resume Next
@@ -223,7 +238,7 @@ errout:
     ''' </summary>
     Public Function REG_GetValue(ByVal Loc As RegLoc, ByVal KeyPath As String, ByVal Keyname As String, Optional ByVal Vorgabe As Object = "", Optional ByVal Codiere As Boolean = False, Optional ByVal Host As String = "") As Object
         On Error GoTo errout
-        Dim Result As Object = Nothing : Dim KeyH As RegistryKey = Nothing
+        Dim Result As Object = Nothing : Dim KeyH As RegistryKey = Nothing : Dim BaseH As RegistryKey = Nothing
 
         Select Case Loc
             Case RegLoc.HKEY_CURRENT_USER
@@ -234,14 +249,14 @@ errout:
                     ' default below.
                     Result = KeyH.GetValue(Keyname)
                 Else
-                    Result = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host).OpenSubKey(KeyPath).GetValue(Keyname)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.CurrentUser, Host) : KeyH = BaseH.OpenSubKey(KeyPath) : Result = KeyH.GetValue(Keyname)
                 End If
             Case RegLoc.HKEY_LOCAL_MACHINE
                 If Host = "" Then
                     KeyH = Registry.LocalMachine.OpenSubKey(KeyPath)
                     Result = KeyH.GetValue(Keyname)
                 Else
-                    Result = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host).OpenSubKey(KeyPath).GetValue(Keyname)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, Host) : KeyH = BaseH.OpenSubKey(KeyPath) : Result = KeyH.GetValue(Keyname)
                 End If
 
             Case RegLoc.HKEY_CLASSESROOT
@@ -249,10 +264,11 @@ errout:
                     KeyH = Registry.ClassesRoot.OpenSubKey(KeyPath)
                     Result = KeyH.GetValue(Keyname)
                 Else
-                    Result = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host).OpenSubKey(KeyPath).GetValue(Keyname)
+                    BaseH = RegistryKey.OpenRemoteBaseKey(RegistryHive.ClassesRoot, Host) : KeyH = BaseH.OpenSubKey(KeyPath) : Result = KeyH.GetValue(Keyname)
                 End If
         End Select
 
+        CloseKeys(KeyH, BaseH)
         If Result Is Nothing And Vorgabe IsNot Nothing Then Result = Vorgabe
         ' Decoding runs after the default is applied, so a string Vorgabe is also passed through
         ' DeCodierenUTF when Codiere is set; the default returned from errout is not.
@@ -261,6 +277,7 @@ errout:
         Return Result
 
 errout:
+        CloseKeys(KeyH, BaseH)
         Result = Vorgabe
         Return Result
         Resume Next
