@@ -35,8 +35,8 @@ Friend Class ftpclient
     ''' </summary>
     Private _RgxWordAndSpaces As New Text.RegularExpressions.Regex(".+? +")
     ''' <summary>
-    ''' Errors are written to the console and not rethrown, so the caller cannot tell whether the
-    ''' file arrived.
+    ''' Errors are written to the console and not rethrown. A download that breaks off leaves no
+    ''' local file.
     ''' </summary>
     Public Sub download(ByVal remoteFile As String, ByVal localFile As String, Optional ByVal PermittOwerwrite As Boolean = False)
         Try
@@ -56,15 +56,18 @@ Friend Class ftpclient
             Dim localFileStream As FileStream = New FileStream(localFile, FileMode.Create)
 
             Dim byteBuffer(bufferSize - 1) As Byte
-            ' Read returns 0 at end of stream, so an empty remote file leaves an empty local file.
-            Dim bytesRead As Integer = ftpStream.Read(byteBuffer, 0, bufferSize)
+            Dim bytesRead As Integer
             Try
+                ' Read returns 0 at end of stream, so an empty remote file leaves an empty local file.
+                bytesRead = ftpStream.Read(byteBuffer, 0, bufferSize)
                 Do While bytesRead > 0
                     localFileStream.Write(byteBuffer, 0, bytesRead)
                     bytesRead = ftpStream.Read(byteBuffer, 0, bufferSize)
                 Loop
             Catch ex As Exception
                 Console.WriteLine(ex.ToString())
+                localFileStream.Close()
+                File.Delete(localFile)
             End Try
 
             localFileStream.Close()
@@ -93,7 +96,13 @@ Friend Class ftpclient
             reqFTP.EnableSsl = useSsl
 
             ftpStream = reqFTP.GetRequestStream()
-            Dim localFileStream As FileStream = New FileStream(localFile, FileMode.Open)
+            Dim localFileStream As FileStream
+            Try
+                localFileStream = New FileStream(localFile, FileMode.Open)
+            Catch
+                reqFTP.Abort()
+                Throw
+            End Try
             Dim byteBuffer(bufferSize - 1) As Byte
             Dim bytesSent As Integer = localFileStream.Read(byteBuffer, 0, bufferSize)
 
@@ -193,7 +202,7 @@ Friend Class ftpclient
             reqFTP.EnableSsl = useSsl
             ftpResponse = DirectCast(reqFTP.GetResponse(), FtpWebResponse)
             getFileCreatedDateTime = ftpResponse.LastModified
-            ftpStream.Close()
+            ftpResponse.GetResponseStream().Close()
             ftpResponse.Close()
             reqFTP = Nothing
         Catch ex As Exception
