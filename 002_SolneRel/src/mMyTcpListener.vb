@@ -35,22 +35,24 @@ Class mMyTcpListener
                 Dim i As Integer
 
                 ' Loop to receive all the data sent by the client. 
-                i = stream.Read(bytes, 0, bytes.Length)
-                ' Reads until the client closes the connection (Read returns 0). The received
-                ' bytes are discarded.
-                While i <> 0
+                Try
                     i = stream.Read(bytes, 0, bytes.Length)
-                End While
-
-                ' Shutdown and end connection 
-                client.Close()
+                    ' Reads until the client closes the connection (Read returns 0). The received
+                    ' bytes are discarded.
+                    While i <> 0
+                        i = stream.Read(bytes, 0, bytes.Length)
+                    End While
+                Finally
+                    ' Shutdown and end connection 
+                    client.Close()
+                End Try
             End While
 
         Catch e As Net.Sockets.SocketException
             Console.WriteLine("SocketException: {0}", e)
         Finally
             ' Stop listening for new clients. 
-            myListener.Stop()
+            If myListener IsNot Nothing Then myListener.Stop()
         End Try
 
         ' Reached only after a SocketException. Other exceptions leave after Stop without this
