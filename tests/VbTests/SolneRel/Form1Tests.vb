@@ -19,7 +19,7 @@ Public Class Form1Tests
         Return {F.ComboBoxInstance.Text, F.CheckBox1.Checked, F.NUD_TOUT.Value, F.CheckBoxSysDB.Checked,
                 String.Join(",", F.CheckedListBoxDB.CheckedItems.Cast(Of String)), F.CheckBoxOwnDir.Checked, F.TextBoxDir.Text,
                 String.Join(",", F.LBPATHS.Items.Cast(Of String)), F.RadioButton3.Checked, F.TB_FTPServer.Text, F.TB_FTPName.Text,
-                F.LabelFTP.Text, F.RBFTP3.Checked, F.UD_FTPRESPONSETIMEOUT.Value, F.RB_EE2.Checked, F.RB_EM0.Checked,
+                F.LabelFTP.Text, F.RBFTP3.Checked, F.UD_FTPPORT.Value, F.UD_FTPRESPONSETIMEOUT.Value, F.RB_EE2.Checked, F.RB_EM0.Checked,
                 F.TB_smtp_server.Text, F.UD_smtp_port.Value, F.CheckBox_ssl.Checked, F.NumericUpDown_Aufbewahrung.Value,
                 F.nud_IndexProz_min.Value, F.nud_IndexProz_max.Value, F.TextBoxTaskvor.Text, F.TextBoxTasknachArg.Text,
                 F.NumericUpDownTaskvor.Value, F.CheckBoxAES.Checked, F.CheckBoxZIP.Checked}
@@ -41,7 +41,7 @@ Public Class Form1Tests
         F.TextBoxDir.Text = Path.Combine(Work, "backup")
         DB_CONN.ZPATHS = {Work}
         F.RadioButton3.Checked = True : F.TB_FTPServer.Text = "127.0.0.1:2121" : F.TB_FTPName.Text = "ftpuser"
-        F.LabelFTP.Text = "/sich/" : F.RBFTP3.Checked = True : F.UD_FTPRESPONSETIMEOUT.Value = 7
+        F.LabelFTP.Text = "/sich/" : F.RBFTP3.Checked = True : F.UD_FTPPORT.Value = 2222 : F.UD_FTPRESPONSETIMEOUT.Value = 7
         F.RB_EE2.Checked = True : F.RB_EM0.Checked = True : F.TB_smtp_server.Text = "mail.example.org" : F.UD_smtp_port.Value = 587
         F.CheckBox_ssl.Checked = True : F.NumericUpDown_Aufbewahrung.Value = 14 : F.nud_IndexProz_min.Value = 12.5D : F.nud_IndexProz_max.Value = 40
         F.TextBoxTaskvor.Text = "/bin/true" : F.TextBoxTasknachArg.Text = "-v" : F.NumericUpDownTaskvor.Value = 3
@@ -54,7 +54,7 @@ Public Class Form1Tests
         Call_(G, "LadenDBopt")
 
         Assert.Equal({Server, "False", "5", "True", Db, "False", Path.Combine(Work, "backup"), Work, "True", "127.0.0.1:2121", "ftpuser",
-                      "/sich/", "True", "7", "True", "True", "mail.example.org", "587", "True", "14", "12.5", "40", "/bin/true", "-v",
+                      "/sich/", "True", "2222", "7", "True", "True", "mail.example.org", "587", "True", "14", "12.5", "40", "/bin/true", "-v",
                       "3", "True", "True"}, Shown(G))
         F.Dispose() : G.Dispose()
     End Sub
@@ -124,6 +124,27 @@ Public Class Form1Tests
         Dim H As GSBFILEHEADER = ReadGSBHEADER(Files(Path.Combine(Work, "backup", Server, Db), "*.gsb").Single())
         Assert.Equal(Db, H.DBNAME)
         Assert.True(H.FULL And H.ISZIPPED And H.ISAES)
+    End Sub
+
+    <Fact>
+    Public Sub BackUpNowListsADatabaseWhoseUploadFailsOnlyAsFailed()
+        Fresh()
+        Dim Db As String = NewDatabase(1)
+        List("DATABASES", Db)
+        Dim Listener As New TcpListener(IPAddress.Loopback, 0)
+        Listener.Start()
+        DbOpt("BACKUPMODE", "ftp") : DbOpt("FTP_SSL", "2") : DbOpt("FTP_SERVER", "127.0.0.1:" & CType(Listener.LocalEndpoint, IPEndPoint).Port)
+        Listener.Stop()
+        READCONN()
+        Dim F As New Form1
+        Call_(F, "LadenDBopt")
+
+        Dim Report As String = WithDialogs(Sub() Call_(F, "MenuItem_SaveDB_Click", F.MenuItem_SaveDB, EventArgs.Empty)).Last()
+
+        F.Dispose()
+        Dim Parts() As String = Report.Split({GetResstring("db_backup_error")}, StringSplitOptions.None)
+        Assert.DoesNotContain(Db, Parts(0))
+        Assert.Contains(Db, Parts(1))
     End Sub
 
     <Fact>

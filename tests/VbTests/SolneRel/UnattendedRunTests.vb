@@ -35,14 +35,16 @@ Public Class UnattendedRunTests
         Assert.Equal("", State())
     End Sub
 
-    <Fact>
-    Public Sub FullRunPrunesFullBackupsOlderThanTheRetentionWithTheirDiffs()
+    <Theory>
+    <InlineData("backup")>
+    <InlineData("back__up")>
+    Public Sub FullRunPrunesFullBackupsOlderThanTheRetentionWithTheirDiffs(ByVal BackupFolder As String)
         Dim Work As String = Fresh()
         Dim A As String = NewDatabase(1)
         List("DATABASES", A)
-        Opt("Aufbewahrung", "3")
-        Dim Folder As String = Path.Combine(Work, "backup", Server, A)
-        Dim Extras As String = Path.Combine(Work, "backup", "ZusatzDir")
+        Opt("Aufbewahrung", "3") : Opt("BACKUPPATH", Path.Combine(Work, BackupFolder))
+        Dim Folder As String = Path.Combine(Work, BackupFolder, Server, A)
+        Dim Extras As String = Path.Combine(Work, BackupFolder, "ZusatzDir")
         Directory.CreateDirectory(Folder) : Directory.CreateDirectory(Extras)
         Dim Old As String = Now.AddDays(-5).ToString("yyyy-MM-dd HH-mm-ss"), Young As String = Now.AddDays(-1).ToString("yyyy-MM-dd HH-mm-ss")
         For Each Name As String In {A & "__FULL__1__" & Old, A & "__DIFF__1__" & Old, A & "__FULL__2__" & Young, A & "__DIFF__2__" & Young}
