@@ -16,26 +16,26 @@ Partial Module M_Backup
             ' WaitForExit blocks the UI thread, so the status text is painted first.
             Application.DoEvents()
             Using pro As New Process()
-            pro.StartInfo.FileName = DB_CONN.TaskVor.Trim
-            pro.StartInfo.Arguments = DB_CONN.TaskVorArg.Trim
-            ' The "runas" verb asks Windows to start the program elevated.
-            pro.StartInfo.Verb = "runas"
-            pro.Start()
-            ' WaitForExit takes milliseconds, so the minutes setting is multiplied by 60000; for
-            ' example, 5 minutes becomes 300000 ms.
-            If pro.WaitForExit(DB_CONN.TaskVorWait * 1000 * 60) = True Then
-                F &= GetResstring("db_taskvor_yes", {pro.StartInfo.FileName})
-            Else
-                F &= GetResstring("db_taskvor_no", {pro.StartInfo.FileName, DB_CONN.TaskVorWait.ToString.Trim})
-                TaskVor = 1
-                If pro.HasExited = False Then
-                    ' Kill is used only when the close request cannot be sent, for example when
-                    ' the process has no main window.
-                    If pro.CloseMainWindow = False Then
-                        pro.Kill()
+                pro.StartInfo.FileName = DB_CONN.TaskVor.Trim
+                pro.StartInfo.Arguments = DB_CONN.TaskVorArg.Trim
+                ' The "runas" verb asks Windows to start the program elevated.
+                pro.StartInfo.Verb = "runas"
+                pro.Start()
+                ' WaitForExit takes milliseconds, so the minutes setting is multiplied by 60000; for
+                ' example, 5 minutes becomes 300000 ms.
+                If pro.WaitForExit(DB_CONN.TaskVorWait * 1000 * 60) = True Then
+                    F &= GetResstring("db_taskvor_yes", {pro.StartInfo.FileName})
+                Else
+                    F &= GetResstring("db_taskvor_no", {pro.StartInfo.FileName, DB_CONN.TaskVorWait.ToString.Trim})
+                    TaskVor = 1
+                    If pro.HasExited = False Then
+                        ' Kill is used only when the close request cannot be sent, for example when
+                        ' the process has no main window.
+                        If pro.CloseMainWindow = False Then
+                            pro.Kill()
+                        End If
                     End If
                 End If
-            End If
             End Using
         Catch ex As Exception
             F &= GetResstring("db_taskvor_error") & vbNewLine & Err.Description
@@ -50,20 +50,20 @@ Partial Module M_Backup
             f1.ToolStripStatusLabel1.Text = GetResstring("db_task_running", {DB_CONN.TaskNach.Trim})
             Application.DoEvents()
             Using pro As New Process()
-            pro.StartInfo.FileName = DB_CONN.TaskNach.Trim
-            pro.StartInfo.Arguments = DB_CONN.TaskNachArg.Trim
-            pro.Start()
-            If pro.WaitForExit(DB_CONN.TaskNachWait * 1000 * 60) = True Then
-                F &= GetResstring("db_tasknach_yes", {pro.StartInfo.FileName})
-            Else
-                F &= GetResstring("db_tasknach_no", {pro.StartInfo.FileName, DB_CONN.TaskNachWait.ToString.Trim})
-                TaskNach = 1
-                If pro.HasExited = False Then
-                    If pro.CloseMainWindow = False Then
-                        pro.Kill()
+                pro.StartInfo.FileName = DB_CONN.TaskNach.Trim
+                pro.StartInfo.Arguments = DB_CONN.TaskNachArg.Trim
+                pro.Start()
+                If pro.WaitForExit(DB_CONN.TaskNachWait * 1000 * 60) = True Then
+                    F &= GetResstring("db_tasknach_yes", {pro.StartInfo.FileName})
+                Else
+                    F &= GetResstring("db_tasknach_no", {pro.StartInfo.FileName, DB_CONN.TaskNachWait.ToString.Trim})
+                    TaskNach = 1
+                    If pro.HasExited = False Then
+                        If pro.CloseMainWindow = False Then
+                            pro.Kill()
+                        End If
                     End If
                 End If
-            End If
             End Using
         Catch ex As Exception
             F &= GetResstring("db_tasknach_error") & vbNewLine & Err.Description

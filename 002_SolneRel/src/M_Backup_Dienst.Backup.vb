@@ -462,26 +462,26 @@ Partial Module M_Backup_Dienst
                                     ' session is closed only while it still reports Connected.
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                     Try
-                                    If _SFTPS.Connected = False Then
-                                        _SFTPS.Connect()
-                                    End If
-                                    If Not _SFTPS.DirExist(_FTPDir) Then
-                                        _SFTPS.Mkdir(_FTPDir)
-                                    End If
-
-                                    If DB_CONN.BackupOwnDir Then
-                                        _FTPDir = _FTPDir & CStr(IIf(_FTPDir.Trim.EndsWith("/"), "", "/")).Trim & DATABASES(i).Trim
+                                        If _SFTPS.Connected = False Then
+                                            _SFTPS.Connect()
+                                        End If
                                         If Not _SFTPS.DirExist(_FTPDir) Then
                                             _SFTPS.Mkdir(_FTPDir)
                                         End If
-                                    End If
-                                    Finally
-                                    If _SFTPS IsNot Nothing Then
-                                        If _SFTPS.Connected Then
-                                            _SFTPS.Close()
-                                            _SFTPS = Nothing
+
+                                        If DB_CONN.BackupOwnDir Then
+                                            _FTPDir = _FTPDir & CStr(IIf(_FTPDir.Trim.EndsWith("/"), "", "/")).Trim & DATABASES(i).Trim
+                                            If Not _SFTPS.DirExist(_FTPDir) Then
+                                                _SFTPS.Mkdir(_FTPDir)
+                                            End If
                                         End If
-                                    End If
+                                    Finally
+                                        If _SFTPS IsNot Nothing Then
+                                            If _SFTPS.Connected Then
+                                                _SFTPS.Close()
+                                                _SFTPS = Nothing
+                                            End If
+                                        End If
                                     End Try
 
                                 Else
@@ -621,17 +621,17 @@ Partial Module M_Backup_Dienst
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                         Try
-                                        If _SFTPS.Connected = False Then
-                                            _SFTPS.Connect()
-                                        End If
-                                        _SFTPS.Put(_File, _FTPDir & CStr(IIf(_FTPDir.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
-                                        Finally
-                                        If _SFTPS IsNot Nothing Then
-                                            If _SFTPS.Connected Then
-                                                _SFTPS.Close()
-                                                _SFTPS = Nothing
+                                            If _SFTPS.Connected = False Then
+                                                _SFTPS.Connect()
                                             End If
-                                        End If
+                                            _SFTPS.Put(_File, _FTPDir & CStr(IIf(_FTPDir.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
+                                            If _SFTPS IsNot Nothing Then
+                                                If _SFTPS.Connected Then
+                                                    _SFTPS.Close()
+                                                    _SFTPS = Nothing
+                                                End If
+                                            End If
                                         End Try
                                     Else
                                         'FTPS
@@ -852,26 +852,26 @@ Partial Module M_Backup_Dienst
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                     Try
-                                    If _SFTPS.Connected = False Then
-                                        _SFTPS.Connect()
-                                    End If
-                                    If Not _SFTPS.DirExist(_FTPDir_1) Then
-                                        _SFTPS.Mkdir(_FTPDir_1)
-                                    End If
-
-                                    If DB_CONN.BackupOwnDir Then
-                                        _FTPDir_1 = _FTPDir_1 & CStr(IIf(_FTPDir_1.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_1(i).Trim
+                                        If _SFTPS.Connected = False Then
+                                            _SFTPS.Connect()
+                                        End If
                                         If Not _SFTPS.DirExist(_FTPDir_1) Then
                                             _SFTPS.Mkdir(_FTPDir_1)
                                         End If
-                                    End If
-                                    Finally
-                                    If _SFTPS IsNot Nothing Then
-                                        If _SFTPS.Connected Then
-                                            _SFTPS.Close()
-                                            _SFTPS = Nothing
+
+                                        If DB_CONN.BackupOwnDir Then
+                                            _FTPDir_1 = _FTPDir_1 & CStr(IIf(_FTPDir_1.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_1(i).Trim
+                                            If Not _SFTPS.DirExist(_FTPDir_1) Then
+                                                _SFTPS.Mkdir(_FTPDir_1)
+                                            End If
                                         End If
-                                    End If
+                                    Finally
+                                        If _SFTPS IsNot Nothing Then
+                                            If _SFTPS.Connected Then
+                                                _SFTPS.Close()
+                                                _SFTPS = Nothing
+                                            End If
+                                        End If
                                     End Try
 
                                 Else
@@ -964,17 +964,17 @@ Partial Module M_Backup_Dienst
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                         Try
-                                        If _SFTPS.Connected = False Then
-                                            _SFTPS.Connect()
-                                        End If
-                                        _SFTPS.Put(_File, _FTPDir_1 & CStr(IIf(_FTPDir_1.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
-                                        Finally
-                                        If _SFTPS IsNot Nothing Then
-                                            If _SFTPS.Connected Then
-                                                _SFTPS.Close()
-                                                _SFTPS = Nothing
+                                            If _SFTPS.Connected = False Then
+                                                _SFTPS.Connect()
                                             End If
-                                        End If
+                                            _SFTPS.Put(_File, _FTPDir_1 & CStr(IIf(_FTPDir_1.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
+                                            If _SFTPS IsNot Nothing Then
+                                                If _SFTPS.Connected Then
+                                                    _SFTPS.Close()
+                                                    _SFTPS = Nothing
+                                                End If
+                                            End If
                                         End Try
                                     Else
                                         'FTPS
@@ -1156,26 +1156,26 @@ Partial Module M_Backup_Dienst
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                     Try
-                                    If _SFTPS.Connected = False Then
-                                        _SFTPS.Connect()
-                                    End If
-                                    If Not _SFTPS.DirExist(_FTPDir_2) Then
-                                        _SFTPS.Mkdir(_FTPDir_2)
-                                    End If
-
-                                    If DB_CONN.BackupOwnDir Then
-                                        _FTPDir_2 = _FTPDir_2 & CStr(IIf(_FTPDir_2.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_2(i).Trim
+                                        If _SFTPS.Connected = False Then
+                                            _SFTPS.Connect()
+                                        End If
                                         If Not _SFTPS.DirExist(_FTPDir_2) Then
                                             _SFTPS.Mkdir(_FTPDir_2)
                                         End If
-                                    End If
-                                    Finally
-                                    If _SFTPS IsNot Nothing Then
-                                        If _SFTPS.Connected Then
-                                            _SFTPS.Close()
-                                            _SFTPS = Nothing
+
+                                        If DB_CONN.BackupOwnDir Then
+                                            _FTPDir_2 = _FTPDir_2 & CStr(IIf(_FTPDir_2.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_2(i).Trim
+                                            If Not _SFTPS.DirExist(_FTPDir_2) Then
+                                                _SFTPS.Mkdir(_FTPDir_2)
+                                            End If
                                         End If
-                                    End If
+                                    Finally
+                                        If _SFTPS IsNot Nothing Then
+                                            If _SFTPS.Connected Then
+                                                _SFTPS.Close()
+                                                _SFTPS = Nothing
+                                            End If
+                                        End If
                                     End Try
 
                                 Else
@@ -1264,17 +1264,17 @@ Partial Module M_Backup_Dienst
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                         Try
-                                        If _SFTPS.Connected = False Then
-                                            _SFTPS.Connect()
-                                        End If
-                                        _SFTPS.Put(_File, _FTPDir_2 & CStr(IIf(_FTPDir_2.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
-                                        Finally
-                                        If _SFTPS IsNot Nothing Then
-                                            If _SFTPS.Connected Then
-                                                _SFTPS.Close()
-                                                _SFTPS = Nothing
+                                            If _SFTPS.Connected = False Then
+                                                _SFTPS.Connect()
                                             End If
-                                        End If
+                                            _SFTPS.Put(_File, _FTPDir_2 & CStr(IIf(_FTPDir_2.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
+                                            If _SFTPS IsNot Nothing Then
+                                                If _SFTPS.Connected Then
+                                                    _SFTPS.Close()
+                                                    _SFTPS = Nothing
+                                                End If
+                                            End If
                                         End Try
                                     Else
                                         'FTPS
@@ -1461,26 +1461,26 @@ Partial Module M_Backup_Dienst
                                     Dim _SFTPS As SFTP_Class
                                     _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                     Try
-                                    If _SFTPS.Connected = False Then
-                                        _SFTPS.Connect()
-                                    End If
-                                    If Not _SFTPS.DirExist(_FTPDir_3) Then
-                                        _SFTPS.Mkdir(_FTPDir_3)
-                                    End If
-
-                                    If DB_CONN.BackupOwnDir Then
-                                        _FTPDir_3 = _FTPDir_3 & CStr(IIf(_FTPDir_3.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_3(i).Trim
+                                        If _SFTPS.Connected = False Then
+                                            _SFTPS.Connect()
+                                        End If
                                         If Not _SFTPS.DirExist(_FTPDir_3) Then
                                             _SFTPS.Mkdir(_FTPDir_3)
                                         End If
-                                    End If
-                                    Finally
-                                    If _SFTPS IsNot Nothing Then
-                                        If _SFTPS.Connected Then
-                                            _SFTPS.Close()
-                                            _SFTPS = Nothing
+
+                                        If DB_CONN.BackupOwnDir Then
+                                            _FTPDir_3 = _FTPDir_3 & CStr(IIf(_FTPDir_3.Trim.EndsWith("/"), "", "/")).Trim & DATABASES_3(i).Trim
+                                            If Not _SFTPS.DirExist(_FTPDir_3) Then
+                                                _SFTPS.Mkdir(_FTPDir_3)
+                                            End If
                                         End If
-                                    End If
+                                    Finally
+                                        If _SFTPS IsNot Nothing Then
+                                            If _SFTPS.Connected Then
+                                                _SFTPS.Close()
+                                                _SFTPS = Nothing
+                                            End If
+                                        End If
                                     End Try
 
                                 Else
@@ -1570,17 +1570,17 @@ Partial Module M_Backup_Dienst
                                         Dim _SFTPS As SFTP_Class
                                         _SFTPS = New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                                         Try
-                                        If _SFTPS.Connected = False Then
-                                            _SFTPS.Connect()
-                                        End If
-                                        _SFTPS.Put(_File, _FTPDir_3 & CStr(IIf(_FTPDir_3.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
-                                        Finally
-                                        If _SFTPS IsNot Nothing Then
-                                            If _SFTPS.Connected Then
-                                                _SFTPS.Close()
-                                                _SFTPS = Nothing
+                                            If _SFTPS.Connected = False Then
+                                                _SFTPS.Connect()
                                             End If
-                                        End If
+                                            _SFTPS.Put(_File, _FTPDir_3 & CStr(IIf(_FTPDir_3.Trim.EndsWith("/"), "", "/")).Trim & Path.GetFileName(_File))
+                                        Finally
+                                            If _SFTPS IsNot Nothing Then
+                                                If _SFTPS.Connected Then
+                                                    _SFTPS.Close()
+                                                    _SFTPS = Nothing
+                                                End If
+                                            End If
                                         End Try
                                     Else
                                         'FTPS

@@ -311,27 +311,27 @@ Partial Module M_Backup_Dienst
             If DB_CONN.FTP_MODE = 2 Then
                 Dim FTPEs As New SFTP_Class(DB_CONN.FTP_SERVER.Trim, DB_CONN.FTP_USER, DB_CONN.FTP_PW)
                 Try
-                If FTPEs.Connected = False Then FTPEs.Connect()
-                FTP_W_DIR = DB_CONN.FTP_DIR
-                If FTPEs.DirExist(FTP_W_DIR) = False Then
-                    FTPEs.Mkdir(FTP_W_DIR)
-                End If
-                If DB_CONN.BackupOwnDir = True Then
-                    ' A "/" is added only when the path does not already end with one, so no
-                    ' double slash appears.
-                    FTP_W_DIR &= CStr(IIf(FTP_W_DIR.Trim.EndsWith("/"), "", "/")).Trim & "ZusatzDir"
+                    If FTPEs.Connected = False Then FTPEs.Connect()
+                    FTP_W_DIR = DB_CONN.FTP_DIR
                     If FTPEs.DirExist(FTP_W_DIR) = False Then
                         FTPEs.Mkdir(FTP_W_DIR)
                     End If
-                End If
-                FTPEs.Put(ZPath, FTP_W_DIR & CStr(IIf(FTP_W_DIR.Trim.EndsWith("/"), "", "/")).Trim & IO.Path.GetFileName(ZPath))
-                Finally
-                If FTPEs IsNot Nothing Then
-                    If FTPEs.Connected = True Then
-                        FTPEs.Close()
-                        If FTPEs IsNot Nothing Then FTPEs = Nothing
+                    If DB_CONN.BackupOwnDir = True Then
+                        ' A "/" is added only when the path does not already end with one, so no
+                        ' double slash appears.
+                        FTP_W_DIR &= CStr(IIf(FTP_W_DIR.Trim.EndsWith("/"), "", "/")).Trim & "ZusatzDir"
+                        If FTPEs.DirExist(FTP_W_DIR) = False Then
+                            FTPEs.Mkdir(FTP_W_DIR)
+                        End If
                     End If
-                End If
+                    FTPEs.Put(ZPath, FTP_W_DIR & CStr(IIf(FTP_W_DIR.Trim.EndsWith("/"), "", "/")).Trim & IO.Path.GetFileName(ZPath))
+                Finally
+                    If FTPEs IsNot Nothing Then
+                        If FTPEs.Connected = True Then
+                            FTPEs.Close()
+                            If FTPEs IsNot Nothing Then FTPEs = Nothing
+                        End If
+                    End If
                 End Try
             Else
                 FTP_W_DIR = DB_CONN.FTP_DIR

@@ -7,26 +7,26 @@ Partial Module M_Backup_Dienst
     Private Function TaskVor_Dienst(ByRef F As String) As Integer
         Try
             Using UpdateProcess As New Process()
-            Dim startInfo As New ProcessStartInfo()
-            startInfo.FileName = DB_CONN.TaskVor.Trim
-            startInfo.Arguments = DB_CONN.TaskVorArg.Trim
-            UpdateProcess.StartInfo = startInfo
-            UpdateProcess.Start()
-            ' The wait is set in minutes and converted to milliseconds. For example, TaskVorWait =
-            ' 5 gives 300000 ms.
-            If UpdateProcess.WaitForExit(DB_CONN.TaskVorWait * 60000) Then
-                F &= GetResstring("db_taskvor_yes", {UpdateProcess.StartInfo.FileName})
-            Else
-                F &= GetResstring("db_taskvor_no", {UpdateProcess.StartInfo.FileName, DB_CONN.TaskVorWait.ToString.Trim})
-                TaskVor_Dienst = 1
-                If Not UpdateProcess.HasExited Then
-                    ' CloseMainWindow asks the program to close. Kill is used only when no close
-                    ' message could be posted.
-                    If Not UpdateProcess.CloseMainWindow Then
-                        UpdateProcess.Kill()
+                Dim startInfo As New ProcessStartInfo()
+                startInfo.FileName = DB_CONN.TaskVor.Trim
+                startInfo.Arguments = DB_CONN.TaskVorArg.Trim
+                UpdateProcess.StartInfo = startInfo
+                UpdateProcess.Start()
+                ' The wait is set in minutes and converted to milliseconds. For example, TaskVorWait =
+                ' 5 gives 300000 ms.
+                If UpdateProcess.WaitForExit(DB_CONN.TaskVorWait * 60000) Then
+                    F &= GetResstring("db_taskvor_yes", {UpdateProcess.StartInfo.FileName})
+                Else
+                    F &= GetResstring("db_taskvor_no", {UpdateProcess.StartInfo.FileName, DB_CONN.TaskVorWait.ToString.Trim})
+                    TaskVor_Dienst = 1
+                    If Not UpdateProcess.HasExited Then
+                        ' CloseMainWindow asks the program to close. Kill is used only when no close
+                        ' message could be posted.
+                        If Not UpdateProcess.CloseMainWindow Then
+                            UpdateProcess.Kill()
+                        End If
                     End If
                 End If
-            End If
             End Using
         Catch ex As Exception
             ' Inside a Catch, Err.Description holds the message of the caught exception.
@@ -41,23 +41,23 @@ Partial Module M_Backup_Dienst
     Private Function TaskNach_Dienst(ByRef F As String) As Integer
         Try
             Using UpdateProcess As New Process()
-            Dim startInfo As New ProcessStartInfo()
-            startInfo.FileName = DB_CONN.TaskNach.Trim
-            startInfo.Arguments = DB_CONN.TaskNachArg.Trim
-            UpdateProcess.StartInfo = startInfo
-            UpdateProcess.Start()
-            ' The wait is in minutes. TaskNachWait = 2 waits 120000 ms.
-            If UpdateProcess.WaitForExit(DB_CONN.TaskNachWait * 60000) Then
-                F &= GetResstring("db_tasknach_yes", {UpdateProcess.StartInfo.FileName})
-            Else
-                F &= GetResstring("db_tasknach_no", {UpdateProcess.StartInfo.FileName, DB_CONN.TaskNachWait.ToString.Trim})
-                TaskNach_Dienst = 1
-                If Not UpdateProcess.HasExited Then
-                    If Not UpdateProcess.CloseMainWindow Then
-                        UpdateProcess.Kill()
+                Dim startInfo As New ProcessStartInfo()
+                startInfo.FileName = DB_CONN.TaskNach.Trim
+                startInfo.Arguments = DB_CONN.TaskNachArg.Trim
+                UpdateProcess.StartInfo = startInfo
+                UpdateProcess.Start()
+                ' The wait is in minutes. TaskNachWait = 2 waits 120000 ms.
+                If UpdateProcess.WaitForExit(DB_CONN.TaskNachWait * 60000) Then
+                    F &= GetResstring("db_tasknach_yes", {UpdateProcess.StartInfo.FileName})
+                Else
+                    F &= GetResstring("db_tasknach_no", {UpdateProcess.StartInfo.FileName, DB_CONN.TaskNachWait.ToString.Trim})
+                    TaskNach_Dienst = 1
+                    If Not UpdateProcess.HasExited Then
+                        If Not UpdateProcess.CloseMainWindow Then
+                            UpdateProcess.Kill()
+                        End If
                     End If
                 End If
-            End If
             End Using
         Catch ex As Exception
             F &= "Fehler beim Ausführen des Tasks nach der Sicherung: " & vbNewLine & Err.Description

@@ -57,42 +57,42 @@ Partial Module M_Backup_Dienst
             Select Case DB_CONN.RB_EM
                 Case 2
                     Using mySmtpClient As New SmtpClient
-                    ' Timeout is in milliseconds, so the send waits at most 60 seconds.
-                    mySmtpClient.Timeout = 60000
-                    mySmtpClient.EnableSsl = DB_CONN.smtp_ssl
-                    mySmtpClient.Host = DB_CONN.smtp_server.Trim
-                    ' Port 25 is the SmtpClient default, so the port is set only when it differs.
-                    If DB_CONN.smtp_port <> 25 Then
-                        mySmtpClient.Port = DB_CONN.smtp_port
-                    End If
-                    ' Credentials are attached only when a user name is set. Otherwise the client
-                    ' sends without authentication.
-                    If DB_CONN.smtp_user.Trim <> "" Then
-                        Dim SMTP_USER As System.Net.NetworkCredential
-                        SMTP_USER = New System.Net.NetworkCredential(DB_CONN.smtp_user.Trim, DB_CONN.smtp_pw.Trim)
-                        mySmtpClient.Credentials = SMTP_USER
-                    End If
+                        ' Timeout is in milliseconds, so the send waits at most 60 seconds.
+                        mySmtpClient.Timeout = 60000
+                        mySmtpClient.EnableSsl = DB_CONN.smtp_ssl
+                        mySmtpClient.Host = DB_CONN.smtp_server.Trim
+                        ' Port 25 is the SmtpClient default, so the port is set only when it differs.
+                        If DB_CONN.smtp_port <> 25 Then
+                            mySmtpClient.Port = DB_CONN.smtp_port
+                        End If
+                        ' Credentials are attached only when a user name is set. Otherwise the client
+                        ' sends without authentication.
+                        If DB_CONN.smtp_user.Trim <> "" Then
+                            Dim SMTP_USER As System.Net.NetworkCredential
+                            SMTP_USER = New System.Net.NetworkCredential(DB_CONN.smtp_user.Trim, DB_CONN.smtp_pw.Trim)
+                            mySmtpClient.Credentials = SMTP_USER
+                        End If
 
-                    Using myMail As New MailMessage()
-                    ' An empty or malformed sender address makes MailAddress throw, which also
-                    ' skips the mail without a message.
-                    myMail.From = New MailAddress(DB_CONN.smtp_absender.Trim)
-                    ' Empty recipient fields are skipped. If both are empty, Send throws because
-                    ' the message has no recipient, and the exception ends in the empty Catch.
-                    If DB_CONN.smtp_empfaenger1.Trim <> "" Then
-                        myMail.To.Add(New MailAddress(DB_CONN.smtp_empfaenger1.Trim))
-                    End If
-                    If DB_CONN.smtp_empfaenger2.Trim <> "" Then
-                        myMail.To.Add(New MailAddress(DB_CONN.smtp_empfaenger2.Trim))
-                    End If
-                    myMail.Subject = pname & GetResstring("MailSubject", SystemInformation.ComputerName.Trim)
-                    myMail.IsBodyHtml = False
-                    myMail.BodyEncoding = System.Text.Encoding.UTF8
-                    myMail.Body = GetResstring("Mail_nodirectanswer") & vbNewLine & vbNewLine
-                    myMail.Body = myMail.Body & """" & M_Backup.GetAllServerName & """" & GetResstring("backup_start_wartung")
+                        Using myMail As New MailMessage()
+                            ' An empty or malformed sender address makes MailAddress throw, which also
+                            ' skips the mail without a message.
+                            myMail.From = New MailAddress(DB_CONN.smtp_absender.Trim)
+                            ' Empty recipient fields are skipped. If both are empty, Send throws because
+                            ' the message has no recipient, and the exception ends in the empty Catch.
+                            If DB_CONN.smtp_empfaenger1.Trim <> "" Then
+                                myMail.To.Add(New MailAddress(DB_CONN.smtp_empfaenger1.Trim))
+                            End If
+                            If DB_CONN.smtp_empfaenger2.Trim <> "" Then
+                                myMail.To.Add(New MailAddress(DB_CONN.smtp_empfaenger2.Trim))
+                            End If
+                            myMail.Subject = pname & GetResstring("MailSubject", SystemInformation.ComputerName.Trim)
+                            myMail.IsBodyHtml = False
+                            myMail.BodyEncoding = System.Text.Encoding.UTF8
+                            myMail.Body = GetResstring("Mail_nodirectanswer") & vbNewLine & vbNewLine
+                            myMail.Body = myMail.Body & """" & M_Backup.GetAllServerName & """" & GetResstring("backup_start_wartung")
 
-                    mySmtpClient.Send(myMail)
-                    End Using
+                            mySmtpClient.Send(myMail)
+                        End Using
                     End Using
             End Select
 
