@@ -41,6 +41,8 @@ Public Class UserDefinedFunctions
 
         Catch ex As Exception
             Dim pip As SqlPipe = SqlContext.Pipe
+            ' A user-defined function has no pipe: there the error goes back as the function's own.
+            If pip Is Nothing Then Throw
             Dim sqlcomm As SqlCommand = New SqlCommand("RAISERROR ( @msg, 11, 1)")
             sqlcomm.Parameters.AddWithValue("@msg", ex.Message)
             pip.ExecuteAndSend(sqlcomm)

@@ -35,8 +35,8 @@ Friend Class ftpclient
     ''' </summary>
     Private _RgxWordAndSpaces As New Text.RegularExpressions.Regex(".+? +")
     ''' <summary>
-    ''' Errors are written to the console and not rethrown. A download that breaks off leaves no
-    ''' local file.
+    ''' Errors are written to the console. A download that breaks off leaves no local file; any other
+    ''' error, such as a missing remote file or a refused login, is rethrown.
     ''' </summary>
     Public Sub download(ByVal remoteFile As String, ByVal localFile As String, Optional ByVal PermittOwerwrite As Boolean = False)
         Try
@@ -76,6 +76,7 @@ Friend Class ftpclient
             reqFTP = Nothing
         Catch ex As Exception
             Console.WriteLine(ex.ToString())
+            Throw
         End Try
     End Sub
 

@@ -20,4 +20,13 @@ Public Class ImplementVdiTests
         Assert.Equal(args, File.ReadAllText(outFile).TrimEnd(ControlChars.Lf).Split(ControlChars.Lf))
     End Sub
 
+    <Fact>
+    Public Sub AProgramThatCannotStartFailsWithItsOwnError()
+        Dim missing As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "REMOTEDBAVE.exe")
+        Dim args As SqlString() = Enumerable.Repeat(New SqlString("1"), 12).ToArray()
+
+        Assert.IsType(Of ComponentModel.Win32Exception)(Record.Exception(Sub() CLR_VDI_PRIVOVIO.UserDefinedFunctions.IMPLEMENTVDI(missing,
+            args(0), args(1), args(2), args(3), args(4), args(5), args(6), args(7), args(8), args(9), args(10), args(11))))
+    End Sub
+
 End Class

@@ -206,6 +206,15 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub FtpDownloadOfAMissingFileFailsAndLeavesNoFile()
+        Dim Local As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".tmp")
+        Dim FTPC As New ftpclient("127.0.0.1:" & Env("FTP_PORT"), Env("FTP_USER"), Env("FTP_PASSWORD"))
+
+        Assert.IsType(Of Net.WebException)(Record.Exception(Sub() FTPC.download("/" & Guid.NewGuid().ToString("N") & ".gsb", Local, True)))
+        Assert.False(File.Exists(Local))
+    End Sub
+
+    <Fact>
     Public Sub TestMailReachesTheSmtpServer()
         Fresh()
         Dim F As New Form1
